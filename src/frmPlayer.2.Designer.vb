@@ -1,0 +1,54 @@
+Partial Class frmPlayer
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToolStripSeparator3 As ToolStripSeparator
+    Friend WithEvents AboutToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripSplitButton1 As ToolStripSplitButton
+    Friend WithEvents SaveAsToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents OpenFileDialog1 As OpenFileDialog
+    Friend WithEvents SaveFileDialog1 As SaveFileDialog
+    Friend WithEvents ToolTip1 As ToolTip
+    Friend WithEvents ToolStripSeparator4 As ToolStripSeparator
+    Friend WithEvents ShowLibraryToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripLabel1 As ToolStripLabel
+    Friend WithEvents ComboGlobalPresets As ToolStripComboBox
+    Friend WithEvents ToolStripButton4 As ToolStripButton
+    Friend WithEvents ToolStripSplitButton2 As ToolStripSplitButton
+    Friend WithEvents SaveAsNewPresetToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents TabPage4 As TabPage
+    Friend WithEvents VuMeterMusic As VUMeter_UserCtrl
+    Friend WithEvents Label11 As Label
+    Friend WithEvents Label10 As Label
+    Friend WithEvents VuMeterVoice As VUMeter_UserCtrl
+    Friend WithEvents TimerRMSLevel As Timer
+    Friend WithEvents Label14 As Label
+    Friend WithEvents Label13 As Label
+    Friend WithEvents Label12 As Label
+    Friend WithEvents PictureBox3 As PictureBox
+    Friend WithEvents RadioButton4 As RadioButton
+    Friend WithEvents RadioButton3 As RadioButton
+    Friend WithEvents RadioButton2 As RadioButton
+    Friend WithEvents RadioButton1 As RadioButton
+    Friend WithEvents RadioButton7 As RadioButton
+    Friend WithEvents RadioButton6 As RadioButton
+    Friend WithEvents RadioButton5 As RadioButton
+    Friend WithEvents GroupBox6 As GroupBox
+    Friend WithEvents TrkBarVolume As TrackBar
+    Friend WithEvents PictureBoxRecMap As PictureBox
+    Friend WithEvents TabPage5 As TabPage
+    Friend WithEvents PbMicX1 As pbMicX
+    Friend WithEvents Label15 As Label
+    Friend WithEvents Label17 As Label
+    Friend WithEvents ChkMicMute As CheckBox
+    Friend WithEvents Label16 As Label
+    Friend WithEvents HScrMicLevel As HScrollBar
+    Friend WithEvents ToolStripSeparator5 As ToolStripSeparator
+    Friend WithEvents ProjectToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ClearRecordedDataToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents TimerWelcome As Timer
+    Friend WithEvents WaveformViewer1 As waveformViewer
+    Friend WithEvents HScrollPitch As HScrollBar
+    Friend WithEvents HScrollTempo As HScrollBar
+    Friend WithEvents Label19 As Label
+    Friend WithEvents Label18 As Label
+End Class

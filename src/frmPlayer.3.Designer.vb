@@ -1,0 +1,51 @@
+Partial Class frmPlayer
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents CtrlGradientFrame1 As JamApp.ctrlGradientFrame
+    Friend WithEvents flatBtnPLAY As JamApp.ctrlFlatButton
+    Friend WithEvents flatBtnREWIND As JamApp.ctrlFlatButton
+    Friend WithEvents flatBtnBACK As JamApp.ctrlFlatButton
+    Friend WithEvents flatBtnFORWARD As JamApp.ctrlFlatButton
+    Friend WithEvents flatBtnNEXT As JamApp.ctrlFlatButton
+    Friend WithEvents flatBtnSTOP As JamApp.ctrlFlatButton
+    Friend WithEvents lblLength As System.Windows.Forms.Label
+    Friend WithEvents TabControl3 As System.Windows.Forms.TabControl
+    Friend WithEvents TabEQ As System.Windows.Forms.TabPage
+    Friend WithEvents CtrlPlaylist1 As JamApp.ctrlPlaylist
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents btnShowLibrary As System.Windows.Forms.Button
+    Friend WithEvents trkEQ1 As System.Windows.Forms.TrackBar
+    Friend WithEvents trkEQ5 As System.Windows.Forms.TrackBar
+    Friend WithEvents trkEQ4 As System.Windows.Forms.TrackBar
+    Friend WithEvents trkEQ3 As System.Windows.Forms.TrackBar
+    Friend WithEvents trkEQ2 As System.Windows.Forms.TrackBar
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents TrkGain As System.Windows.Forms.TrackBar
+    Friend WithEvents btnEQPreset As System.Windows.Forms.Button
+    Friend WithEvents mnuEQPreset As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuSavePreset As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SavePresetDialog As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents lblRepeat As System.Windows.Forms.Label
+    Friend WithEvents picRepeat As System.Windows.Forms.PictureBox
+    Friend WithEvents hscrollBalance As System.Windows.Forms.HScrollBar
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents btnResetPitch As System.Windows.Forms.Button
+    Friend WithEvents btnResetBalance As System.Windows.Forms.Button
+    Friend WithEvents btnResetTempo As System.Windows.Forms.Button
+    Friend WithEvents btnOptions As System.Windows.Forms.Button
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents lblhelp As System.Windows.Forms.Label
+    Friend WithEvents LinkLabel1 As System.Windows.Forms.LinkLabel
+    Friend WithEvents mnuHelp As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents mnuHelp1 As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,55 @@
+Partial Public Class frmPlayer
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents BtnRec As System.Windows.Forms.Button
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents HScrollBar1 As System.Windows.Forms.HScrollBar
+    Friend WithEvents TimeDisplay As System.Windows.Forms.Label
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents ChkDelay As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboEQPreset As System.Windows.Forms.ComboBox
+    Friend WithEvents HScrBassIntensity As System.Windows.Forms.HScrollBar
+    Friend WithEvents ChkBassReduction As System.Windows.Forms.CheckBox
+    Friend WithEvents HScrReverbMix As System.Windows.Forms.HScrollBar
+    Friend WithEvents HScrReverbSize As System.Windows.Forms.HScrollBar
+    Friend WithEvents ChkEQ As System.Windows.Forms.CheckBox
+    Friend WithEvents ChkReverb As System.Windows.Forms.CheckBox
+    Friend WithEvents HScrDelayMix As System.Windows.Forms.HScrollBar
+    Friend WithEvents HScrDelayTime As System.Windows.Forms.HScrollBar
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents VScrMusicLevel As System.Windows.Forms.VScrollBar
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents HScrVoiceRemoval As System.Windows.Forms.HScrollBar
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents VScrVoiceLevel As System.Windows.Forms.VScrollBar
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents ComboMusicEQ As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckBox6 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox7 As System.Windows.Forms.CheckBox
+    Friend WithEvents TimerPlayback As System.Windows.Forms.Timer
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents HScrEQIntensity As System.Windows.Forms.HScrollBar
+    Friend WithEvents lblAppTitle As Label
+    Friend WithEvents btnOpen As Button
+    Friend WithEvents ToolStripButton1 As ToolStripButton
+    Friend WithEvents ToolStripButton2 As ToolStripButton
+    Friend WithEvents ToolStripButton3 As ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents ToolStripButton6 As ToolStripButton
+    Friend WithEvents ToolStripButton7 As ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As ToolStripSeparator
+    Friend WithEvents ToolStripDropDownButton1 As ToolStripDropDownButton
+    Friend WithEvents SettingsToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripDropDownButton2 As ToolStripDropDownButton
+    Friend WithEvents HelpToolStripMenuItem As ToolStripMenuItem
+End Class
