@@ -396,7 +396,7 @@ Public Class PUSHPlayerClass
     Public Sub QuickSeek(TimePos As Double)
 
         Seek(TimePos)
-        PrevFillTime = Timer
+        PrevFillTime = DateAndTime.Timer
         wClock.SetTime(LastSeekTime)
 
     End Sub
@@ -407,7 +407,7 @@ Public Class PUSHPlayerClass
     ''' <param name="BypassML"> When true, it bypass the ML stream and let the original file to be played</param>
     Public Sub Play(BypassML As Boolean)
         'Init fill times.
-        PrevFillTime = Timer
+        PrevFillTime = DateAndTime.Timer
         ExitPlayerThread = False
         ' The clock starts from the last seek position, not from zero.
         wClock.SetTime(LastSeekTime)

@@ -42,14 +42,14 @@ Public Class PlayerClass
 
     Public Function GetVoiceRMS() As Integer 'Int32
         Dim L, R As Int32
-        GetRMSLevel(wVoiceHandle, L, R)
+        gfDLLHeader_managed.GetRMSLevel(wVoiceHandle, L, R)
         ' The "/" gives a Double that is rounded on return, to even on ties: 5 and 6 average 5.5
         ' and return 6.
         Return (L + R) / 2
     End Function
     Public Function GetMusicRMS() As Integer 'Int32
         Dim L, R As Int32
-        GetRMSLevel(wMusicHandle, L, R)
+        gfDLLHeader_managed.GetRMSLevel(wMusicHandle, L, R)
         Return (L + R) / 2
     End Function
 

@@ -18,16 +18,16 @@ Public Class PlayerClockClass
     End Property
 
     Sub Reset()
-        Stime = Timer
+        Stime = DateAndTime.Timer
     End Sub
 
     Function GetTime() As Double
-        Dim r As Double = Timer - Stime
+        Dim r As Double = DateAndTime.Timer - Stime
         If r < 0 Then
             ' Mitternacht (am App-Ende) berücksichtigen, dann gehts zum Tagesanfang zurück
             ' und Timer liefert ständig kleinere Werte
             Stime = -(86400 - Stime)
-            r = Timer - Stime
+            r = DateAndTime.Timer - Stime
         End If
 
         Return r * wTempo
@@ -35,6 +35,6 @@ Public Class PlayerClockClass
 
     Sub SetTime(Secs As Double)
         ' This inverts GetTime. At factor 1.5, a position of 6 s puts Stime 4 s before Timer.
-        Stime = Timer - Secs / wTempo
+        Stime = DateAndTime.Timer - Secs / wTempo
     End Sub
 End Class

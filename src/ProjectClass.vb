@@ -225,7 +225,7 @@ Public Class ProjectClass
         wMusicFile = value
         ' For an empty file name the snapshot is kept and the marks are not reset.
         If value <> "" Then
-            Snapshot = SnapshotManager.LoadSnapshot(MusicFile)
+            Snapshot = Module1.SnapshotManager.LoadSnapshot(MusicFile)
             If wResetMarks Then ResetMarks()
         End If
         RaiseEvent MusicFileChanged()

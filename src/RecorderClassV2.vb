@@ -119,14 +119,14 @@ Public Class RecorderClassV2
                     Dim tiempo0 As Double, tiempoDif As Double
 
 
-                    tiempo0 = Timer
+                    tiempo0 = DateAndTime.Timer
                     ' A length of 0 asks BASS how many bytes are waiting. There is no timeout, so
                     ' this returns only once the first data has arrived.
                     Do
                         SilenceBuffer = BASSMain.BASS_ChannelGetData(recHandle, IntPtr.Zero, 0)
 
                     Loop Until SilenceBuffer <> 0
-                    tiempoDif = Timer - tiempo0
+                    tiempoDif = DateAndTime.Timer - tiempo0
 
                     tiempoDif = Util.UTIL_FixValue(tiempoDif, 0, 1000)
                     ' Timer is in seconds. Worked number: a 0.5 s wait gives 22.05, stored as 22,

@@ -599,7 +599,7 @@ Public Class FXVoiceRemovalClass
 
         ' The factor goes to the DSP as its user value, scaled by 100. For example, sFactor
         ' 0.75 is passed as 75.
-        FXHandle = BASSMain.BASS_ChannelSetDSP(StreamHandle, gfDLLHeader_managed.get_RemoveVocalsDSP_memaddress, CType(sFactor * 100, IntPtr), 10)
+        FXHandle = BASSMain.BASS_ChannelSetDSP(StreamHandle, gfDLLHeader_managed.RemoveVocalsDSP_memaddress, CType(sFactor * 100, IntPtr), 10)
     End Sub
 
     Public Sub StreamRemoveFX()

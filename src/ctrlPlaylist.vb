@@ -5,7 +5,6 @@ Public Class ctrlPlaylist
     Const VK_SHIFT As Integer = &H10
     Const VK_CONTROL As Integer = &H11
 
-    Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Integer) As UShort
 
     ''' <summary>
     ''' Used for measuring string size

@@ -258,7 +258,7 @@ Public Class frmConfig
     End Sub
     Private Sub PictureBox1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PictureBox1.Paint
         If recCurLevel <> 0 Then
-            e.Graphics.FillRectangle(Brushes.Green, 0, 0, PictureBox1.Width * (recCurLevel / 40), PictureBox1.Height)
+            e.Graphics.FillRectangle(Brushes.Green, 0, 0, CInt(PictureBox1.Width * (recCurLevel / 40)), PictureBox1.Height)
         End If
     End Sub
 

@@ -446,7 +446,6 @@ Partial Public Class frmPlayer
 
         End Try
     End Sub
-    Dim _resizing = False
     Private Sub frmPlayer_ResizeBegin(sender As Object, e As EventArgs) Handles Me.ResizeBegin
         SetResizing(True)
     End Sub
@@ -620,6 +619,116 @@ Partial Public Class frmPlayer
 
         Project.AudioLibrarySettings.IsDefaultProject = True
 
+    End Sub
+
+    Public Sub UpdateUndoRedo()
+        ToolStripButton6.Enabled = Project.UndoCount > 0
+        ToolStripButton7.Enabled = Project.RedoCount > 0
+    End Sub
+
+    ''' <summary>
+    ''' Voice EQ presets are "- None" and the files in the voice preset folder; music EQ presets
+    ''' are the names EQCollection reads from the music preset folder.
+    ''' </summary>
+    Private Sub LoadPresets()
+        ComboEQPreset.Items.Clear()
+        ComboEQPreset.Items.Add(New FXEQClass().EmptyPresetName)
+        Try
+            For Each wFile As String In Directory.GetFiles(UTIL_GetAbsolutePath(My.Settings.FXEqPresetsPathVoice), "*.xml")
+                ComboEQPreset.Items.Add(Path.GetFileName(wFile))
+            Next
+        Catch ex As Exception
+        End Try
+
+        ComboMusicEQ.Items.Clear()
+        EQCollection.LoadPresets()
+        For Each wPreset In EQCollection.Presets
+            ComboMusicEQ.Items.Add(wPreset.Name)
+        Next
+    End Sub
+
+    Private Sub Update_GlobalPresetsList()
+        ComboGlobalPresets.Items.Clear()
+        Try
+            For Each wFile As String In Directory.GetFiles(UTIL_GetAbsolutePath(My.Settings.GlobalPresetsPath), "*.xml")
+                ComboGlobalPresets.Items.Add(Path.GetFileNameWithoutExtension(wFile))
+            Next
+        Catch ex As Exception
+        End Try
+        If ComboGlobalPresets.Items.Count > 0 Then ComboGlobalPresets.SelectedIndex = 0
+    End Sub
+
+    Private Sub UpdateMicLevel()
+        LockMicStatusChange = True
+        HScrMicLevel.Value = UTIL_FixBound(PbMicX1.MicVolume, HScrMicLevel.Minimum, HScrMicLevel.Maximum)
+        ChkMicMute.Checked = (PbMicX1.MicMute = pbMicX.pb_MUTE_STATE.On_Renamed)
+        LockMicStatusChange = False
+    End Sub
+
+    Private Sub ShowAboutBox()
+        MsgBox(AppName & " v" & AppVersion, MsgBoxStyle.Information, "About " & AppName)
+    End Sub
+
+    Private Sub btnOpen_Click(sender As Object, e As EventArgs) Handles btnOpen.Click
+        OpenFileDialog1.AddExtension = True
+        OpenFileDialog1.DefaultExt = "*.mp3"
+        OpenFileDialog1.Filter = "Audio files|*.mp3;*.wav;*.wma;*.ogg;*.flac;*.m4a|All files|*.*"
+        OpenFileDialog1_OkPressed = False
+        OpenFileDialog1.RestoreDirectory = True
+        OpenFileDialog1.CheckFileExists = True
+        OpenFileDialog1.CheckPathExists = True
+        OpenFileDialog1.Multiselect = True
+        OpenFileDialog1.ShowDialog()
+        If OpenFileDialog1.FileName <> "" And OpenFileDialog1_OkPressed Then
+            If IsPlaying Then
+                AddToList(OpenFileDialog1.FileNames, False)
+            Else
+                StopPlaybackOrRecording()
+                AddToList(OpenFileDialog1.FileNames, True)
+            End If
+        End If
+    End Sub
+
+    Private Sub OpenFileDialog1_FileOk(sender As Object, e As CancelEventArgs) Handles OpenFileDialog1.FileOk
+        OpenFileDialog1_OkPressed = True
+    End Sub
+
+    Private Sub SaveFileDialog1_FileOk(sender As Object, e As CancelEventArgs) Handles SaveFileDialog1.FileOk
+        SaveFileDialog1_OkPressed = True
+    End Sub
+
+    Private Sub ShowLibrary_Click(sender As Object, e As EventArgs) Handles ShowLibraryToolStripMenuItem.Click
+        If frmAudioLibraryOBJ.Visible Then
+            frmAudioLibraryOBJ.Activate()
+        Else
+            frmAudioLibraryOBJ.Location = New Point(Me.Left + Me.Width, Me.Top)
+            frmAudioLibraryOBJ.Show(Me)
+        End If
+    End Sub
+
+    Private Sub HScrollPitch_Scroll(sender As Object, e As ScrollEventArgs) Handles HScrollPitch.Scroll
+        If Not ScrollBars_LoadMode Then Project.Pitch = HScrollPitch.Value / 10
+    End Sub
+
+    Private Sub HScrollTempo_Scroll(sender As Object, e As ScrollEventArgs) Handles HScrollTempo.Scroll
+        If Not ScrollBars_LoadMode Then Project.Tempo = HScrollTempo.Value
+    End Sub
+
+    ''' <summary>
+    ''' Left and Right step back and forward, Up and Down go to the previous and next song, Space
+    ''' plays or stops. ProcessCmdKey sends the arrow keys here.
+    ''' </summary>
+    Private Sub frmPlayer_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        Select Case e.KeyCode
+            Case Keys.Left : If flatBtnBACK.Enabled Then BtnBack_Click(Nothing)
+            Case Keys.Right : If flatBtnFORWARD.Enabled Then BtnForward_Click(Nothing)
+            Case Keys.Up : If Not IsRecording Then CtrlPlaylist1.JumpToPreviousItem()
+            Case Keys.Down : If Not IsRecording Then CtrlPlaylist1.JumpToNextItem()
+            Case Keys.Space : BtnPlay_Click(Nothing)
+            Case Else : Exit Sub
+        End Select
+        e.Handled = True
+        e.SuppressKeyPress = True
     End Sub
 
 End Class

@@ -38,7 +38,7 @@ Partial Public Class frmPlayer
     ''' holds at the time. Assigning a new ProjectClass detaches them from the old object and
     ''' attaches them to the new one. Setting it to Nothing leaves them attached to nothing.
     ''' </summary>
-    Private WithEvents ProjectEvents As ProjectClass
+    Friend WithEvents ProjectEvents As ProjectClass
     Private SaveFileDialog1_OkPressed As Boolean
     Private OpenFileDialog1_OkPressed As Boolean
     Private HScrollBar1_LockCounter As Integer
@@ -87,6 +87,13 @@ Partial Public Class frmPlayer
     ''' finalization.
     ''' </summary>
     Private topleftRect_Path As Drawing2D.GraphicsPath
+    Private topleftBrush As Drawing2D.LinearGradientBrush
+
+    ''' <summary>
+    ''' Win32 z-order values for SetWindowPos's hWndInsertAfter.
+    ''' </summary>
+    Private Shared ReadOnly HWND_TOPMOST As New IntPtr(-1)
+    Private Shared ReadOnly HWND_NOTOPMOST As New IntPtr(-2)
 
 #End Region
 

@@ -192,7 +192,7 @@ Partial Friend Class pbMicX
 	''' Declare statements without Auto marshal as ANSI, so each Char in these ByValArray fields
 	''' takes one byte; szPname is 32 bytes, matching MAXPNAMELEN.
 	''' </summary>
-	<StructLayout(LayoutKind.Sequential)> Private Structure MIXERCAPS
+	<StructLayout(LayoutKind.Sequential)> Friend Structure MIXERCAPS
 		Public wMid As Short
 		Public wPid As Short
 		Public vDriverVersion As Integer
@@ -201,7 +201,7 @@ Partial Friend Class pbMicX
 		Public cDestinations As Integer
 	End Structure
 
-	<StructLayout(LayoutKind.Sequential)> Private Structure MIXERCONTROL
+	<StructLayout(LayoutKind.Sequential)> Friend Structure MIXERCONTROL
 		Public cbStruct As Integer
 		Public dwControlID As Integer
 		Public dwControlType As Integer
@@ -228,7 +228,7 @@ Partial Friend Class pbMicX
 		Public fValue As Integer
 	End Structure
 
-	<StructLayout(LayoutKind.Sequential)> Private Structure MIXERCONTROLDETAILS
+	<StructLayout(LayoutKind.Sequential)> Friend Structure MIXERCONTROLDETAILS
 		Public cbStruct As Integer
 		Public dwControlID As Integer
 		Public cChannels As Integer
@@ -241,7 +241,7 @@ Partial Friend Class pbMicX
 		Public dwValue As Integer
 	End Structure
 
-	<StructLayout(LayoutKind.Sequential)> Private Structure MIXERLINE
+	<StructLayout(LayoutKind.Sequential)> Friend Structure MIXERLINE
 		Public cbStruct As Integer
 		Public dwDestination As Integer
 		Public dwSource As Integer
@@ -262,7 +262,7 @@ Partial Friend Class pbMicX
 		<VBFixedString(MAXPNAMELEN), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValArray, SizeConst:=MAXPNAMELEN)> Public szPname() As Char
 	End Structure
 
-	<StructLayout(LayoutKind.Sequential)> Private Structure MIXERLINECONTROLS
+	<StructLayout(LayoutKind.Sequential)> Friend Structure MIXERLINECONTROLS
 		Public cbStruct As Integer
 		Public dwLineID As Integer
 		Public dwControl As Integer
@@ -272,16 +272,6 @@ Partial Friend Class pbMicX
 	End Structure
 
 
-	Private Declare Function mixerClose Lib "winmm.dll" (ByVal hmx As Integer) As Integer
-	Private Declare Function mixerGetDevCaps Lib "winmm.dll" Alias "mixerGetDevCapsA" (ByVal uMxId As Integer, ByRef pmxcaps As MIXERCAPS, ByVal cbmxcaps As Integer) As Integer
-	Private Declare Function mixerGetControlDetails Lib "winmm.dll" Alias "mixerGetControlDetailsA" (ByVal hmxobj As Integer, ByRef pMxcd As MIXERCONTROLDETAILS, ByVal fdwDetails As Integer) As Integer
-	Private Declare Function mixerGetLineControls Lib "winmm.dll" Alias "mixerGetLineControlsA" (ByVal hmxobj As Integer, ByRef pmxlc As MIXERLINECONTROLS, ByVal fdwControls As Integer) As Integer
-	Private Declare Function mixerGetLineInfo Lib "winmm.dll" Alias "mixerGetLineInfoA" (ByVal hmxobj As Integer, ByRef pmxl As MIXERLINE, ByVal fdwInfo As Integer) As Integer
-	Private Declare Function mixerOpen Lib "winmm.dll" (ByRef phmx As Integer, ByVal uMxId As Integer, ByVal dwCallback As Integer, ByVal dwInstance As Integer, ByVal fdwOpen As Integer) As Integer
-	Private Declare Function mixerSetControlDetails Lib "winmm.dll" (ByVal hmxobj As Integer, ByRef pMxcd As MIXERCONTROLDETAILS, ByVal fdwDetails As Integer) As Integer
-	Private Declare Function GlobalAlloc Lib "kernel32" (ByVal wFlags As Integer, ByVal dwBytes As Integer) As Integer
-	Private Declare Function GlobalLock Lib "kernel32" (ByVal hMem As Integer) As Integer
-	Private Declare Function GlobalFree Lib "kernel32" (ByVal hMem As Integer) As Integer
 
 
 	'Interface Declarations:

@@ -250,9 +250,9 @@ Public Class StartUpForm
         ' Push alone decides when the loop ends; Stop and the mixer free run only after it returns
         ' False.
         While myPush.Push
-            last_time = Timer
+            last_time = DateAndTime.Timer
 
-            While (Timer - last_time) > 0.1
+            While (DateAndTime.Timer - last_time) > 0.1
                 Application.DoEvents()
             End While
 
