@@ -41,22 +41,27 @@ Public Class WaveSnapshot
         Dim wHandle As Integer = BASSMain.BASS_StreamCreateFileEX(0, wFilePath, 0, 0, BASS_STREAM_DECODE)
         If wHandle = 0 Then Return Nothing
         Dim Snapshot As New WaveSnapshot With {.FilePath = wFilePath, .FileSize = FileLen(wFilePath), .FileTicks = FileDateTime(wFilePath).Ticks}
-        ' 16-bit stereo: one frame of RatioMS milliseconds is RatioMS * 44.1 * 4 bytes.
-        Dim FrameBytes As Integer = Snapshot.RatioMS * 441 \ 10 * 4
-        Dim Buffer As IntPtr = Marshal.AllocHGlobal(FrameBytes)
-        Dim Samples(FrameBytes \ 2 - 1) As Short
+        ' 16-bit stereo at 44100 Hz: one envelope frame is RatioMS * 44.1 sample frames.
+        Dim FramesPerPeak As Integer = Snapshot.RatioMS * 441 \ 10
+        Const BufferBytes As Integer = 65536
+        Dim Buffer As IntPtr = Marshal.AllocHGlobal(BufferBytes)
+        Dim Samples(BufferBytes \ 2 - 1) As Short
         Dim Peaks As New List(Of Byte)
+        Dim PeakL As Integer = 0, PeakR As Integer = 0, FrameCount As Integer = 0
         Do
-            Dim BytesRead As Integer = BASSMain.BASS_ChannelGetData(wHandle, Buffer, FrameBytes)
+            Dim BytesRead As Integer = BASSMain.BASS_ChannelGetData(wHandle, Buffer, BufferBytes)
             If BytesRead <= 0 Then Exit Do
             Marshal.Copy(Buffer, Samples, 0, BytesRead \ 2)
-            Dim PeakL As Integer = 0, PeakR As Integer = 0
             For i As Integer = 0 To BytesRead \ 2 - 2 Step 2
                 PeakL = Math.Max(PeakL, Math.Abs(CInt(Samples(i))))
                 PeakR = Math.Max(PeakR, Math.Abs(CInt(Samples(i + 1))))
+                FrameCount += 1
+                If FrameCount = FramesPerPeak Then
+                    Peaks.Add(CByte(Math.Min(PeakL \ 128, 255)))
+                    Peaks.Add(CByte(Math.Min(PeakR \ 128, 255)))
+                    PeakL = 0 : PeakR = 0 : FrameCount = 0
+                End If
             Next
-            Peaks.Add(CByte(Math.Min(PeakL \ 128, 255)))
-            Peaks.Add(CByte(Math.Min(PeakR \ 128, 255)))
         Loop
         Marshal.FreeHGlobal(Buffer)
         BASSMain.BASS_StreamFree(wHandle)

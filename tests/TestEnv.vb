@@ -30,3 +30,59 @@ Module TestEnv
         End Using
     End Sub
 End Module
+
+''' <summary>
+''' The program started once for all tests that need it, as its main form's Load starts it, with
+''' every setting path in a temporary folder and a WAV file as its command line. What the start
+''' produced is kept before later tests change it.
+''' </summary>
+Module TestApp
+    Public Root As String
+    Public StartWav As String
+    Public Player As frmPlayer
+    Public StartMusicFile As String, StartMusicLength As Double, StartMark1 As Double, StartEQBand1 As Integer, StartPlaying As Boolean
+
+    Public Sub EnsureStarted()
+        If Player IsNot Nothing Then Exit Sub
+        Root = NewTempDir()
+        With My.Settings
+            .DefaultProjectPath = Root & "\SongPresets"
+            .DefaultProjectAudioPath = Root & "\SongPresets\DefaultAudio"
+            .LibraryDataFile = Root & "\library.dat"
+            .IniPath = Root & "\settings.xml"
+            .FXEqPresetsPathVoice = Root & "\EQ"
+            .FXEqPresetsPathMusic = Root & "\EQ Music"
+            .JamAppMusicEQPath = Root & "\EQ"
+            .GlobalPresetsPath = Root & "\Presets"
+            .SnapshotCachePath = Root & "\SnapshotCache"
+            .DefaultPlaylist = Root & "\default.m3u"
+            .SettingsPath = Root
+        End With
+        IO.Directory.CreateDirectory(Root & "\Music")
+        StartWav = Root & "\Music\start.wav"
+        MakeWav(StartWav, 3, 440)
+        IO.File.WriteAllText(Root & "\settings.xml", "<Settings><LibraryScanFolders>|" & Root & "\Music</LibraryScanFolders><Player.EQBand1Gain>5</Player.EQBand1Gain></Settings>")
+        Dim CommandLine = GetType(ApplicationServices.ConsoleApplicationBase).GetProperty("InternalCommandLine", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        CommandLine.SetValue(My.Application, New ObjectModel.ReadOnlyCollection(Of String)({StartWav}))
+
+        Player = New frmPlayer
+        Player.Show()
+        StartMusicFile = Project.MusicFile
+        StartMusicLength = Project.MusicLength
+        StartMark1 = Project.Marks(1)
+        StartEQBand1 = Player.trkEQ1.Value
+        StartPlaying = Player.IsPlaying
+        Pump(500)
+    End Sub
+
+    ''' <summary>
+    ''' Lets the window handle its messages for the given time.
+    ''' </summary>
+    Public Sub Pump(ByVal Milliseconds As Integer)
+        Dim Until As Date = Now.AddMilliseconds(Milliseconds)
+        Do While Now < Until
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+End Module

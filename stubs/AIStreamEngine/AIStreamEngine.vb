@@ -68,11 +68,11 @@ Namespace AIStreamEngine.DataFlow
     ''' </summary>
     Public Class TensorFlowModelStream
         Inherits AudioStream
-        Private Const N = 2048, H = 1024, LogN = 11
+        Private Const N = 2048, H = 1024
         Private Shared ReadOnly Wnd() As Single = Enumerable.Range(0, N).Select(Function(i) CSng(Math.Sqrt(0.5 - 0.5 * Math.Cos(2 * Math.PI * i / N)))).ToArray()
         Private _bypass As Boolean
         Friend LastBypassed As Boolean
-        Private InL(N - 1), InR(N - 1), Acc(N * 8 - 1), PrevMag(N \ 2), Out(-1) As Single
+        Private InL(N - 1), InR(N - 1), PrevMag(N \ 2), Out(-1) As Single, Acc(N * 8 - 1) As Double
         Private OutLen, Discard As Integer, InReal, OutDone As Long, InEnded As Boolean
 
         Public Sub New()
@@ -120,37 +120,67 @@ Namespace AIStreamEngine.DataFlow
             If got < H Then InEnded = True
             InReal += got
             Array.Copy(InL, H, InL, 0, H) : Array.Copy(InR, H, InR, 0, H)
-            Dim z(N - 1) As Complex
             For i = 0 To H - 1 : InL(H + i) = inp(i * 2) : InR(H + i) = inp(i * 2 + 1) : Next
-            For i = 0 To N - 1 : z(i).X = InL(i) * Wnd(i) : z(i).Y = InR(i) * Wnd(i) : Next
-            FastFourierTransform.FFT(True, LogN, z)
-            Dim m(3, N \ 2) As Single, by = Bypass
+            Dim zr(N - 1), zi(N - 1) As Double                                  ' L + iR in one transform
+            For i = 0 To N - 1 : zr(i) = InL(i) * Wnd(i) : zi(i) = InR(i) * Wnd(i) : Next
+            FFT(zr, zi, False)
+            Dim m(3, N \ 2) As Double, by = Bypass
             For k = 0 To N \ 2
-                Dim a = z(k), b = z((N - k) Mod N), f = k * 44100.0 / N
-                Dim lr = (a.X + b.X) / 2, li = (a.Y - b.Y) / 2, rr = (a.Y + b.Y) / 2, ri = (b.X - a.X) / 2
+                Dim j = (N - k) Mod N, f = k * 44100.0 / N
+                Dim lr = (zr(k) + zr(j)) / 2, li = (zi(k) - zi(j)) / 2, rr = (zi(k) + zi(j)) / 2, ri = (zr(j) - zr(k)) / 2
                 Dim mL = Math.Sqrt(lr * lr + li * li), mR = Math.Sqrt(rr * rr + ri * ri)
                 Dim centre = 1 - Math.Sqrt((lr - rr) ^ 2 + (li - ri) ^ 2) / (mL + mR + 0.000001)
                 Dim bass = Clamp((200 - f) / 80), v = (1 - bass) * Clamp((f - 150) / 150) * Clamp((5000 - f) / 1500) * centre * centre
-                Dim onset = If(mL + mR > 3 * PrevMag(k) + 0.01, 1.0, 0.0), d = (1 - bass - v) * Math.Max(Clamp((f - 4000) / 2000), onset)
+                Dim onset = If(mL + mR > 3 * PrevMag(k) + 1, 1.0, 0.0), d = (1 - bass - v) * Math.Max(Clamp((f - 4000) / 2000), onset)
                 PrevMag(k) = CSng(mL + mR)
                 If by Then bass = 0 : v = 1 : d = 0
-                m(0, k) = CSng(v) : m(1, k) = CSng(d) : m(2, k) = CSng(bass) : m(3, k) = CSng(1 - bass - v - d)
+                m(0, k) = v : m(1, k) = d : m(2, k) = bass : m(3, k) = 1 - bass - v - d
             Next
             For s = 0 To 3
-                Dim y(N - 1) As Complex
+                Dim yr(N - 1), yi(N - 1) As Double
                 For k = 0 To N - 1
-                    Dim g = m(s, Math.Min(k, N - k)) : y(k).X = z(k).X * g : y(k).Y = z(k).Y * g
+                    Dim g = m(s, Math.Min(k, N - k)) : yr(k) = zr(k) * g : yi(k) = zi(k) * g
                 Next
-                FastFourierTransform.FFT(False, LogN, y)
-                For i = 0 To N - 1 : Acc(i * 8 + s * 2) += y(i).X * Wnd(i) : Acc(i * 8 + s * 2 + 1) += y(i).Y * Wnd(i) : Next
+                FFT(yr, yi, True)
+                For i = 0 To N - 1 : Acc(i * 8 + s * 2) += yr(i) * Wnd(i) / N : Acc(i * 8 + s * 2 + 1) += yi(i) * Wnd(i) / N : Next
             Next
             If Discard > 0 Then
                 Discard -= H                                                  ' the analysis delay
             Else
                 If (OutLen + H) * 8 > Out.Length Then Array.Resize(Out, (OutLen + H) * 16)
-                Array.Copy(Acc, 0, Out, OutLen * 8, H * 8) : OutLen += H
+                For i = 0 To H * 8 - 1 : Out(OutLen * 8 + i) = CSng(Acc(i)) : Next
+                OutLen += H
             End If
             Array.Copy(Acc, H * 8, Acc, 0, H * 8) : Array.Clear(Acc, H * 8, H * 8)
+        End Sub
+
+        ' In-place radix-2 FFT; the inverse is not scaled.
+        Private Shared ReadOnly CosT() As Double = Enumerable.Range(0, N \ 2).Select(Function(k) Math.Cos(2 * Math.PI * k / N)).ToArray()
+        Private Shared ReadOnly SinT() As Double = Enumerable.Range(0, N \ 2).Select(Function(k) Math.Sin(2 * Math.PI * k / N)).ToArray()
+        Private Shared Sub FFT(re() As Double, im() As Double, inverse As Boolean)
+            Dim j = 0
+            For i = 1 To N - 1
+                Dim bit = N >> 1
+                While (j And bit) <> 0
+                    j = j Xor bit : bit >>= 1
+                End While
+                j = j Or bit
+                If i < j Then
+                    Dim t = re(i) : re(i) = re(j) : re(j) = t : t = im(i) : im(i) = im(j) : im(j) = t
+                End If
+            Next
+            Dim len = 2
+            While len <= N
+                Dim half = len \ 2, st = N \ len
+                For i = 0 To N - 1 Step len
+                    For k = 0 To half - 1
+                        Dim wr = CosT(k * st), wi = If(inverse, SinT(k * st), -SinT(k * st)), a = i + k, b = a + half
+                        Dim xr = re(b) * wr - im(b) * wi, xi = re(b) * wi + im(b) * wr
+                        re(b) = re(a) - xr : im(b) = im(a) - xi : re(a) += xr : im(a) += xi
+                    Next
+                Next
+                len *= 2
+            End While
         End Sub
         Private Shared Function Clamp(x As Double) As Double
             Return Math.Min(1, Math.Max(0, x))
