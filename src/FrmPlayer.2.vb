@@ -469,4 +469,300 @@ Partial Public Class frmPlayer
         Project.FileChanged = True
     End Sub
 
+    '------------------- TOOLBAR SECTION --------------------
+    Private Sub AboutToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AboutToolStripMenuItem.Click
+        lblAppTitle_Click(Nothing, Nothing)
+    End Sub
+
+    Private Sub HelpToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles HelpToolStripMenuItem.Click
+        mnuHelp1_Click(Nothing, Nothing)
+    End Sub
+
+    Private Sub SettingsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SettingsToolStripMenuItem.Click
+        btnOptions_Click(Nothing, Nothing)
+    End Sub
+
+    ' New and Open stop first and let SaveProject_Continue keep the old project; the old player is
+    ' freed only once the new project is there.
+    Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles ToolStripButton1.Click
+        StopPlaybackOrRecording()
+        If SaveProject_Continue() Then
+            Project.Player.Free()
+            CreateNewProject()
+            Project.FileChanged = False
+        End If
+    End Sub
+
+    Private Sub ToolStripButton2_Click(sender As Object, e As EventArgs) Handles ToolStripButton2.Click
+        StopPlaybackOrRecording()
+        If SaveProject_Continue() = False Then Exit Sub
+
+        OpenFileDialog1.AddExtension = True
+        OpenFileDialog1.DefaultExt = ProjectsExtension
+        OpenFileDialog1.Filter = "JamApp projects|*" & ProjectsExtensionOPEN & "|All files|*.*"
+        OpenFileDialog1_OkPressed = False
+        OpenFileDialog1.RestoreDirectory = True
+        OpenFileDialog1.CheckFileExists = True
+        OpenFileDialog1.CheckPathExists = True
+        OpenFileDialog1.Multiselect = False
+        OpenFileDialog1.ShowDialog()
+        If OpenFileDialog1.FileName <> "" And OpenFileDialog1_OkPressed Then
+            ' LoadProject leaves the current project as it is when the file can't be read.
+            Dim OldPlayer As PUSHPlayerClass = Project.Player
+            If LoadProject(OpenFileDialog1.FileName) Then OldPlayer.Free()
+        End If
+    End Sub
+
+    Private Sub ToolStripSplitButton1_ButtonClick(sender As Object, e As EventArgs) Handles ToolStripSplitButton1.ButtonClick
+        If Project.ProjectFilename = "" Then
+            SaveAsToolStripMenuItem_Click(Nothing, Nothing)
+        ElseIf SaveProject(Project.ProjectFilename) = False Then
+            MsgBox("Can't save the project to " & Project.ProjectFilename, MsgBoxStyle.Exclamation)
+        End If
+    End Sub
+
+    Private Sub SaveAsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SaveAsToolStripMenuItem.Click
+        SaveFileDialog1.AddExtension = True
+        SaveFileDialog1.DefaultExt = ProjectsExtension
+        SaveFileDialog1.Filter = "JamApp projects|*" & ProjectsExtension
+        SaveFileDialog1_OkPressed = False
+        SaveFileDialog1.RestoreDirectory = True
+        SaveFileDialog1.ShowDialog()
+        If SaveFileDialog1.FileName <> "" And SaveFileDialog1_OkPressed Then
+            If SaveProject(SaveFileDialog1.FileName) = False Then MsgBox("Can't save the project to " & SaveFileDialog1.FileName, MsgBoxStyle.Exclamation)
+        End If
+    End Sub
+
+    Private Sub ToolStripButton3_Click(sender As Object, e As EventArgs) Handles ToolStripButton3.Click
+        ' ExportToWMA lets messages run while it writes, so a second click could start another.
+        If ExportDialogShown Then Exit Sub
+        ExportDialogShown = True
+        StopPlaybackOrRecording()
+
+        SaveFileDialog1.AddExtension = True
+        SaveFileDialog1.DefaultExt = "wma"
+        SaveFileDialog1.Filter = "Windows Media Audio|*.wma"
+        SaveFileDialog1_OkPressed = False
+        SaveFileDialog1.RestoreDirectory = True
+        SaveFileDialog1.ShowDialog()
+        If SaveFileDialog1.FileName <> "" And SaveFileDialog1_OkPressed Then
+            If Project.ExportToWMA(SaveFileDialog1.FileName) = False Then MsgBox("Can't export to " & SaveFileDialog1.FileName, MsgBoxStyle.Exclamation)
+        End If
+        ExportDialogShown = False
+    End Sub
+
+    Private Sub ToolStripButton6_Click(sender As Object, e As EventArgs) Handles ToolStripButton6.Click
+        Project.Undo()
+    End Sub
+
+    Private Sub ToolStripButton7_Click(sender As Object, e As EventArgs) Handles ToolStripButton7.Click
+        Project.Redo()
+    End Sub
+
+    ' A global preset is the voice effects saved as <name>.xml in the presets folder.
+    Private Sub ToolStripButton4_Click(sender As Object, e As EventArgs) Handles ToolStripButton4.Click
+        If ComboGlobalPresets.SelectedIndex < 0 Then Exit Sub
+        Project.LoadGlobalPreset(UTIL_GetAbsolutePath(My.Settings.GlobalPresetsPath) & "\" & ComboGlobalPresets.Text & ".xml")
+        Project.FileChanged = True
+    End Sub
+
+    Private Sub ToolStripSplitButton2_ButtonClick(sender As Object, e As EventArgs) Handles ToolStripSplitButton2.ButtonClick
+        If ComboGlobalPresets.SelectedIndex < 0 Then
+            SaveAsNewPresetToolStripMenuItem_Click(Nothing, Nothing)
+        Else
+            Project.VoiceFX.SaveSettingsToFile(UTIL_GetAbsolutePath(My.Settings.GlobalPresetsPath) & "\" & ComboGlobalPresets.Text & ".xml")
+        End If
+    End Sub
+
+    Private Sub SaveAsNewPresetToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SaveAsNewPresetToolStripMenuItem.Click
+        Dim PresetName As String = Trim(InputBox("Name of the new preset:", "Save as new preset"))
+        If PresetName = "" Then Exit Sub
+        Project.VoiceFX.SaveSettingsToFile(UTIL_GetAbsolutePath(My.Settings.GlobalPresetsPath) & "\" & PresetName & ".xml")
+        Update_GlobalPresetsList()
+        ComboGlobalPresets.SelectedItem = PresetName
+    End Sub
+
+    Private Sub ClearRecordedDataToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ClearRecordedDataToolStripMenuItem.Click
+        Project.ClearRecordedData()
+    End Sub
+
+    '------------------- VOICE EFFECTS SECTION --------------------
+    ' Switching an effect restarts the chain, which attaches only the enabled effects.
+    Private Sub ChkDelay_CheckedChanged(sender As Object, e As EventArgs) Handles ChkDelay.CheckedChanged
+        If Project Is Nothing Then Exit Sub
+        Project.VoiceFX.Delay.Enabled = ChkDelay.Checked
+        If IsPlaying Then Project.VoiceFX.StreamRestartFX()
+        Project.FileChanged = True
+    End Sub
+
+    Private Sub ChkReverb_CheckedChanged(sender As Object, e As EventArgs) Handles ChkReverb.CheckedChanged
+        If Project Is Nothing Then Exit Sub
+        Project.VoiceFX.Reverb.Enabled = ChkReverb.Checked
+        If IsPlaying Then Project.VoiceFX.StreamRestartFX()
+        Project.FileChanged = True
+    End Sub
+
+    Private Sub ChkEQ_CheckedChanged(sender As Object, e As EventArgs) Handles ChkEQ.CheckedChanged
+        If Project Is Nothing Then Exit Sub
+        Project.VoiceFX.EQ.Enabled = ChkEQ.Checked
+        If IsPlaying Then Project.VoiceFX.StreamRestartFX()
+        Project.FileChanged = True
+    End Sub
+
+    Private Sub ChkBassReduction_CheckedChanged(sender As Object, e As EventArgs) Handles ChkBassReduction.CheckedChanged
+        If Project Is Nothing Then Exit Sub
+        Project.VoiceFX.BassReduction.Enabled = ChkBassReduction.Checked
+        If IsPlaying Then Project.VoiceFX.StreamRestartFX()
+        Project.FileChanged = True
+    End Sub
+
+    ' The EQ's bands are rebuilt from its preset and level when it is attached again; the restart
+    ' leaves a switched-off EQ detached.
+    Private Sub ComboEQPreset_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboEQPreset.SelectedIndexChanged
+        If Project Is Nothing Then Exit Sub
+        Project.VoiceFX.EQ.sPresetName = ComboEQPreset.Text
+        If IsPlaying Then Project.VoiceFX.StreamRestartFX()
+        Project.FileChanged = True
+    End Sub
+
+    Private Sub HScrEQIntensity_Scroll(sender As Object, e As ScrollEventArgs) Handles HScrEQIntensity.Scroll
+        Project.VoiceFX.EQ.sLevel = HScrEQIntensity.Value
+        If IsPlaying Then Project.VoiceFX.StreamRestartFX()
+        Project.FileChanged = True
+    End Sub
+
+    Private Sub HScrBassIntensity_Scroll(sender As Object, e As ScrollEventArgs) Handles HScrBassIntensity.Scroll
+        Project.VoiceFX.BassReduction.sfGain = HScrBassIntensity.Value
+        If IsPlaying Then Project.VoiceFX.BassReduction.UpdateFXSettings()
+        Project.FileChanged = True
+    End Sub
+
+    Private Sub HScrVoiceRemoval_Scroll(sender As Object, e As ScrollEventArgs) Handles HScrVoiceRemoval.Scroll
+        Project.MusicFX.VoiceReduction.sFactor = HScrVoiceRemoval.Value
+        If IsPlaying Then Project.MusicFX.VoiceReduction.UpdateFXSettings()
+        Project.FileChanged = True
+    End Sub
+
+    Private Sub ComboMusicEQ_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboMusicEQ.SelectedIndexChanged
+        Dim pq = EQCollection.GetPreset(ComboMusicEQ.Text)
+
+        If pq IsNot Nothing Then
+            trkEQ1.Value = pq.Band1Gain
+            trkEQ2.Value = pq.Band2Gain
+            trkEQ3.Value = pq.Band3Gain
+            trkEQ4.Value = pq.Band4Gain
+            trkEQ5.Value = pq.Band5Gain
+            TrkGain.Value = pq.Gain
+        End If
+    End Sub
+
+    Private Sub RadioButton1_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton1.CheckedChanged, RadioButton2.CheckedChanged, RadioButton3.CheckedChanged, RadioButton4.CheckedChanged, RadioButton5.CheckedChanged, RadioButton6.CheckedChanged, RadioButton7.CheckedChanged
+        If Project Is Nothing Then Exit Sub
+        ' Unchecking the previous button raises this too; only the checked one counts.
+        With DirectCast(sender, RadioButton)
+            If .Checked Then
+                Project.VoiceGainDB = CDbl(.Tag)
+                Project.FileChanged = True
+            End If
+        End With
+    End Sub
+
+    '------------------- MIX SECTION --------------------
+    ' CheckBox6 is "Solo music" and CheckBox7 "Solo voice". Checking one unchecks the other; the
+    ' lock keeps that second change from acting on its own.
+    Private Sub CheckBox6_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox6.CheckedChanged, CheckBox7.CheckedChanged
+        If LockSoloCheckbox Or Project Is Nothing Then Exit Sub
+        LockSoloCheckbox = True
+        If sender Is CheckBox6 AndAlso CheckBox6.Checked Then CheckBox7.Checked = False
+        If sender Is CheckBox7 AndAlso CheckBox7.Checked Then CheckBox6.Checked = False
+        LockSoloCheckbox = False
+
+        If CheckBox6.Checked Then
+            Project.SoloChannel(SoloChannelPar_ENUM.Music)
+        ElseIf CheckBox7.Checked Then
+            Project.SoloChannel(SoloChannelPar_ENUM.Voice)
+        Else
+            Project.SoloChannel(SoloChannelPar_ENUM.None)
+        End If
+    End Sub
+
+    ' The level bars have 100% at the top, so the level is 100 minus the value.
+    Private Sub VScrMusicLevel_Scroll(sender As Object, e As ScrollEventArgs) Handles VScrMusicLevel.Scroll
+        Project.MusicLevel = 100 - VScrMusicLevel.Value
+        Project.FileChanged = True
+    End Sub
+
+    Private Sub VScrVoiceLevel_Scroll(sender As Object, e As ScrollEventArgs) Handles VScrVoiceLevel.Scroll
+        Project.VoiceLevel = 100 - VScrVoiceLevel.Value
+        Project.FileChanged = True
+    End Sub
+
+    ' The main volume belongs to the program, not to the project, and new projects start at it.
+    Private Sub TrkBarVolume_Scroll(sender As Object, e As EventArgs) Handles TrkBarVolume.Scroll
+        MainVolume = TrkBarVolume.Value
+        Project.MainLevel = MainVolume
+    End Sub
+
+    Private Sub TimerRMSLevel_Tick(sender As Object, e As EventArgs) Handles TimerRMSLevel.Tick
+        If Project Is Nothing Then Exit Sub
+        VuMeterMusic.Value = Project.GetMusicRMS()
+        VuMeterVoice.Value = Project.GetVoiceRMS()
+    End Sub
+
+    '------------------- MICROPHONE SECTION --------------------
+    ' UpdateMicLevel sets these controls under LockMicStatusChange, so they don't write back.
+    Private Sub HScrMicLevel_Scroll(sender As Object, e As ScrollEventArgs) Handles HScrMicLevel.Scroll
+        If LockMicStatusChange Then Exit Sub
+        PbMicX1.MicVolume = HScrMicLevel.Value
+    End Sub
+
+    Private Sub ChkMicMute_CheckedChanged(sender As Object, e As EventArgs) Handles ChkMicMute.CheckedChanged
+        If LockMicStatusChange Then Exit Sub
+        If ChkMicMute.Checked Then
+            PbMicX1.MicMute = pbMicX.pb_MUTE_STATE.On_Renamed
+        Else
+            PbMicX1.MicMute = pbMicX.pb_MUTE_STATE.Off
+        End If
+    End Sub
+
+    Private Sub PbMicX1_MicChange() Handles PbMicX1.MicMuteChange, PbMicX1.MicVolumeChange
+        UpdateMicLevel()
+    End Sub
+
+    '------------------- RECORDINGS AND MARKS SECTION --------------------
+    ' Each take is a bar from its start for its length, on the scale of the whole song.
+    Private Sub PictureBoxRecMap_Paint(sender As Object, e As PaintEventArgs) Handles PictureBoxRecMap.Paint
+        If Project Is Nothing Then Exit Sub
+        Dim SongLength As Double = Project.GetAudioLength()
+        If SongLength <= 0 Then Exit Sub
+        Dim PixelsPerSec As Double = PictureBoxRecMap.ClientSize.Width / SongLength
+
+        For Each Take As VoiceFileClass In Project.VoiceFileList.GetFileCollection
+            e.Graphics.FillRectangle(Brushes.Red, CInt(Take.StartTime * PixelsPerSec), 0, Math.Max(1, CInt(Take.Length * PixelsPerSec)), PictureBoxRecMap.ClientSize.Height)
+        Next
+    End Sub
+
+    ' Takes can make the song longer than its music, so the seek bar follows the takes' length.
+    Private Sub ProjectEvents_VoiceFileListChanged() Handles ProjectEvents.VoiceFileListChanged, ProjectEvents.UndoRedo_Action
+        PictureBoxRecMap.Refresh()
+        HScrollBar1.Maximum = CInt(Project.GetAudioLength() + HScrollBar1.LargeChange)
+        UpdateUndoRedo()
+    End Sub
+
+    Private Sub ProjectEvents_UndoUpdated() Handles ProjectEvents.UndoUpdated
+        UpdateUndoRedo()
+    End Sub
+
+    Private Sub ProjectEvents_VoiceFXChanged() Handles ProjectEvents.VoiceFXChanged
+        VoiceFX_UpdateControls()
+    End Sub
+
+    Private Sub WaveformViewer1_Clicked(X As Integer, Sec As Double) Handles WaveformViewer1.Clicked
+        HScrollBar1.Value = CInt(UTIL_FixValue(Sec, 0, HScrollBar1.Maximum))
+    End Sub
+
+    Private Sub WaveformViewer1_MarkMoved(Index As Integer) Handles WaveformViewer1.MarkMoved
+        Project.Marks(Index) = WaveformViewer1.Marks(Index)
+    End Sub
+
 End Class

@@ -340,7 +340,10 @@ Public Class ProjectClass
         Player.Seek(StartTime)
 
         If Recorder.InitRecording = True Then
-            Throw New NotImplementedException("Recording with ML support")
+            Recorder.Start()
+            Player.Play(StemSeparationBypass)
+            IsRecording = True
+            Return True
         End If
     End Function
 

@@ -4,6 +4,10 @@ Partial Public Class frmPlayer
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        ' Releasing the owned windows (the library) makes Mono lay the form out again. Run from the
+        ' finalizer, that layout can meet fonts already finalized and throw, so none is done while
+        ' the form goes away.
+        Me.SuspendLayout()
         Try
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
@@ -74,8 +78,6 @@ Partial Public Class frmPlayer
         Me.PictureBox2 = New System.Windows.Forms.PictureBox()
         Me.lblRepeat = New System.Windows.Forms.Label()
         Me.picRepeat = New System.Windows.Forms.PictureBox()
-        Me.Label32 = New System.Windows.Forms.Label()
-        Me.LinkLabel1 = New System.Windows.Forms.LinkLabel()
         Me.CtrlGradientFrame1 = New JamApp.ctrlGradientFrame()
         Me.flatBtnREWIND = New JamApp.ctrlFlatButton()
         Me.flatBtnBACK = New JamApp.ctrlFlatButton()
@@ -86,6 +88,8 @@ Partial Public Class frmPlayer
         Me.BtnRec = New System.Windows.Forms.Button()
         Me.Label22 = New System.Windows.Forms.Label()
         Me.TrkBarVolume = New System.Windows.Forms.TrackBar()
+        Me.Label32 = New System.Windows.Forms.Label()
+        Me.LinkLabel1 = New System.Windows.Forms.LinkLabel()
         Me.WaveformViewer1 = New JamApp.waveformViewer()
         Me.PictureBoxRecMap = New System.Windows.Forms.PictureBox()
         Me.HScrollBar1 = New System.Windows.Forms.HScrollBar()
@@ -627,29 +631,10 @@ Partial Public Class frmPlayer
         Me.picRepeat.Visible = False
         Me.ToolTip1.SetToolTip(Me.picRepeat, "Repeat is on")
         '
-        'Label32
-        '
-        Me.Label32.AutoSize = True
-        Me.Label32.BackColor = System.Drawing.Color.Transparent
-        Me.Label32.Location = New System.Drawing.Point(360, 116)
-        Me.Label32.Name = "Label32"
-        Me.Label32.Size = New System.Drawing.Size(49, 13)
-        Me.Label32.TabIndex = 13
-        Me.Label32.Text = "Website:"
-        '
-        'LinkLabel1
-        '
-        Me.LinkLabel1.AutoSize = True
-        Me.LinkLabel1.BackColor = System.Drawing.Color.Transparent
-        Me.LinkLabel1.Location = New System.Drawing.Point(420, 116)
-        Me.LinkLabel1.Name = "LinkLabel1"
-        Me.LinkLabel1.Size = New System.Drawing.Size(110, 13)
-        Me.LinkLabel1.TabIndex = 14
-        Me.LinkLabel1.TabStop = True
-        Me.LinkLabel1.Text = "www.vendor.example"
-        '
         'CtrlGradientFrame1
         '
+        Me.CtrlGradientFrame1.Controls.Add(Me.LinkLabel1)
+        Me.CtrlGradientFrame1.Controls.Add(Me.Label32)
         Me.CtrlGradientFrame1.Controls.Add(Me.TrkBarVolume)
         Me.CtrlGradientFrame1.Controls.Add(Me.Label22)
         Me.CtrlGradientFrame1.Controls.Add(Me.BtnRec)
@@ -666,7 +651,7 @@ Partial Public Class frmPlayer
         Me.CtrlGradientFrame1.Name = "CtrlGradientFrame1"
         Me.CtrlGradientFrame1.ShowText = False
         Me.CtrlGradientFrame1.Size = New System.Drawing.Size(356, 132)
-        Me.CtrlGradientFrame1.TabIndex = 15
+        Me.CtrlGradientFrame1.TabIndex = 13
         Me.CtrlGradientFrame1.Text = "Transport"
         '
         'flatBtnREWIND
@@ -745,7 +730,7 @@ Partial Public Class frmPlayer
         '
         Me.Label22.AutoSize = True
         Me.Label22.BackColor = System.Drawing.Color.Transparent
-        Me.Label22.Location = New System.Drawing.Point(10, 86)
+        Me.Label22.Location = New System.Drawing.Point(10, 82)
         Me.Label22.Name = "Label22"
         Me.Label22.Size = New System.Drawing.Size(42, 13)
         Me.Label22.TabIndex = 7
@@ -755,7 +740,7 @@ Partial Public Class frmPlayer
         '
         Me.TrkBarVolume.AutoSize = False
         Me.TrkBarVolume.LargeChange = 10
-        Me.TrkBarVolume.Location = New System.Drawing.Point(60, 78)
+        Me.TrkBarVolume.Location = New System.Drawing.Point(60, 74)
         Me.TrkBarVolume.Maximum = 100
         Me.TrkBarVolume.Name = "TrkBarVolume"
         Me.TrkBarVolume.Size = New System.Drawing.Size(236, 36)
@@ -764,6 +749,27 @@ Partial Public Class frmPlayer
         Me.TrkBarVolume.Value = 100
         Me.ToolTip1.SetToolTip(Me.TrkBarVolume, "Main volume")
         '
+        'Label32
+        '
+        Me.Label32.AutoSize = True
+        Me.Label32.BackColor = System.Drawing.Color.Transparent
+        Me.Label32.Location = New System.Drawing.Point(10, 114)
+        Me.Label32.Name = "Label32"
+        Me.Label32.Size = New System.Drawing.Size(49, 13)
+        Me.Label32.TabIndex = 9
+        Me.Label32.Text = "Website:"
+        '
+        'LinkLabel1
+        '
+        Me.LinkLabel1.AutoSize = True
+        Me.LinkLabel1.BackColor = System.Drawing.Color.Transparent
+        Me.LinkLabel1.Location = New System.Drawing.Point(64, 114)
+        Me.LinkLabel1.Name = "LinkLabel1"
+        Me.LinkLabel1.Size = New System.Drawing.Size(110, 13)
+        Me.LinkLabel1.TabIndex = 10
+        Me.LinkLabel1.TabStop = True
+        Me.LinkLabel1.Text = "www.vendor.example"
+        '
         'WaveformViewer1
         '
         Me.WaveformViewer1.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
@@ -771,7 +777,7 @@ Partial Public Class frmPlayer
         Me.WaveformViewer1.LoopMark = -1
         Me.WaveformViewer1.Name = "WaveformViewer1"
         Me.WaveformViewer1.Size = New System.Drawing.Size(952, 110)
-        Me.WaveformViewer1.TabIndex = 16
+        Me.WaveformViewer1.TabIndex = 14
         Me.WaveformViewer1.TotalMarks = 9
         Me.ToolTip1.SetToolTip(Me.WaveformViewer1, "Waveform: drag the numbered marks, right-click for loop options")
         '
@@ -782,7 +788,7 @@ Partial Public Class frmPlayer
         Me.PictureBoxRecMap.Location = New System.Drawing.Point(4, 284)
         Me.PictureBoxRecMap.Name = "PictureBoxRecMap"
         Me.PictureBoxRecMap.Size = New System.Drawing.Size(952, 8)
-        Me.PictureBoxRecMap.TabIndex = 17
+        Me.PictureBoxRecMap.TabIndex = 15
         Me.PictureBoxRecMap.TabStop = False
         Me.ToolTip1.SetToolTip(Me.PictureBoxRecMap, "Parts of the song with recorded voice")
         '
@@ -796,7 +802,7 @@ Partial Public Class frmPlayer
         Me.HScrollBar1.Name = "HScrollBar1"
         Me.HScrollBar1.Size = New System.Drawing.Size(952, 17)
         Me.HScrollBar1.SmallChange = 1
-        Me.HScrollBar1.TabIndex = 18
+        Me.HScrollBar1.TabIndex = 16
         Me.ToolTip1.SetToolTip(Me.HScrollBar1, "Playback position")
         '
         'TabControl1
@@ -810,7 +816,7 @@ Partial Public Class frmPlayer
         Me.TabControl1.Name = "TabControl1"
         Me.TabControl1.SelectedIndex = 0
         Me.TabControl1.Size = New System.Drawing.Size(400, 338)
-        Me.TabControl1.TabIndex = 19
+        Me.TabControl1.TabIndex = 17
         '
         'TabPage1
         '
@@ -1535,7 +1541,7 @@ Partial Public Class frmPlayer
         Me.TabControl3.Name = "TabControl3"
         Me.TabControl3.SelectedIndex = 0
         Me.TabControl3.Size = New System.Drawing.Size(280, 338)
-        Me.TabControl3.TabIndex = 20
+        Me.TabControl3.TabIndex = 18
         '
         'TabEQ
         '
@@ -1903,7 +1909,7 @@ Partial Public Class frmPlayer
         Me.Label23.Location = New System.Drawing.Point(694, 322)
         Me.Label23.Name = "Label23"
         Me.Label23.Size = New System.Drawing.Size(50, 13)
-        Me.Label23.TabIndex = 21
+        Me.Label23.TabIndex = 19
         Me.Label23.Text = "Playlist"
         '
         'btnOpen
@@ -1912,7 +1918,7 @@ Partial Public Class frmPlayer
         Me.btnOpen.Location = New System.Drawing.Point(752, 316)
         Me.btnOpen.Name = "btnOpen"
         Me.btnOpen.Size = New System.Drawing.Size(96, 23)
-        Me.btnOpen.TabIndex = 22
+        Me.btnOpen.TabIndex = 20
         Me.btnOpen.Text = "Add files..."
         Me.btnOpen.UseVisualStyleBackColor = True
         Me.ToolTip1.SetToolTip(Me.btnOpen, "Add audio files to the playlist")
@@ -1923,7 +1929,7 @@ Partial Public Class frmPlayer
         Me.btnShowLibrary.Location = New System.Drawing.Point(854, 316)
         Me.btnShowLibrary.Name = "btnShowLibrary"
         Me.btnShowLibrary.Size = New System.Drawing.Size(102, 23)
-        Me.btnShowLibrary.TabIndex = 23
+        Me.btnShowLibrary.TabIndex = 21
         Me.btnShowLibrary.Text = "Library..."
         Me.btnShowLibrary.UseVisualStyleBackColor = True
         Me.ToolTip1.SetToolTip(Me.btnShowLibrary, "Show the audio library")
@@ -1934,7 +1940,7 @@ Partial Public Class frmPlayer
         Me.CtrlPlaylist1.Location = New System.Drawing.Point(694, 344)
         Me.CtrlPlaylist1.Name = "CtrlPlaylist1"
         Me.CtrlPlaylist1.Size = New System.Drawing.Size(262, 312)
-        Me.CtrlPlaylist1.TabIndex = 24
+        Me.CtrlPlaylist1.TabIndex = 22
         Me.ToolTip1.SetToolTip(Me.CtrlPlaylist1, "Playlist: double-click a song to play it")
         '
         'frmPlayer
@@ -1954,8 +1960,6 @@ Partial Public Class frmPlayer
         Me.Controls.Add(Me.PictureBoxRecMap)
         Me.Controls.Add(Me.WaveformViewer1)
         Me.Controls.Add(Me.CtrlGradientFrame1)
-        Me.Controls.Add(Me.LinkLabel1)
-        Me.Controls.Add(Me.Label32)
         Me.Controls.Add(Me.picRepeat)
         Me.Controls.Add(Me.lblRepeat)
         Me.Controls.Add(Me.PictureBox2)

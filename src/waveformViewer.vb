@@ -421,5 +421,18 @@ Public Class waveformViewer
     End Sub
 
     Private Sub mnuResetMarks_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuResetMarks.Click
+        If wSnapshot Is Nothing Then Exit Sub
+        Dim MarkStep As Double
+        Dim wMark As Double
+        Dim i As Integer
+        ' The marks are spread one step apart from the start over the snapshot's length, as the
+        ' project spreads them for a new song; MarkMoved lets the owner take each one.
+        MarkStep = CInt(wSnapshot.TotalSamples / wSnapshot.Channels) * (wSnapshot.RatioMS / 1000) / (wTotalMarks + 1)
+        wMark = 0
+        For i = 0 To wTotalMarks
+            Me(i) = wMark
+            RaiseEvent MarkMoved(i)
+            wMark += MarkStep
+        Next
     End Sub
 End Class

@@ -14,7 +14,7 @@ Public Class StartTests
         Assert.Equal(0.3, StartMark1, 2)
         Assert.True(StartPlaying)
         ' The stand-in output device pulls the music in real time.
-        Assert.InRange(Project.Player.GetCurTime, 0.3, 3.0)
+        Assert.InRange(StartPlayTime, 0.3, 3.0)
     End Sub
 
     <Fact>

@@ -40,7 +40,7 @@ Module TestApp
     Public Root As String
     Public StartWav As String
     Public Player As frmPlayer
-    Public StartMusicFile As String, StartMusicLength As Double, StartMark1 As Double, StartEQBand1 As Integer, StartPlaying As Boolean
+    Public StartMusicFile As String, StartMusicLength As Double, StartMark1 As Double, StartEQBand1 As Integer, StartPlaying As Boolean, StartPlayTime As Double
 
     Public Sub EnsureStarted()
         If Player IsNot Nothing Then Exit Sub
@@ -65,15 +65,27 @@ Module TestApp
         Dim CommandLine = GetType(ApplicationServices.ConsoleApplicationBase).GetProperty("InternalCommandLine", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         CommandLine.SetValue(My.Application, New ObjectModel.ReadOnlyCollection(Of String)({StartWav}))
 
-        Player = New frmPlayer
+        ' The main form is the default instance, as My.Application makes it.
+        Player = My.MyProject.Forms.frmPlayer
         Player.Show()
+
         StartMusicFile = Project.MusicFile
         StartMusicLength = Project.MusicLength
         StartMark1 = Project.Marks(1)
         StartEQBand1 = Player.trkEQ1.Value
         StartPlaying = Player.IsPlaying
         Pump(500)
+        StartPlayTime = Project.Player.GetCurTime
+        Invoke(Player, "StopPlaybackOrRecording")
     End Sub
+
+    ''' <summary>
+    ''' Calls a private method of the program, as its own event handlers do.
+    ''' </summary>
+    Public Function Invoke(ByVal Target As Object, ByVal MethodName As String, ParamArray Args() As Object) As Object
+        Return Target.GetType.GetMethod(MethodName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).Invoke(Target, Args)
+    End Function
+
 
     ''' <summary>
     ''' Lets the window handle its messages for the given time.
@@ -85,4 +97,30 @@ Module TestApp
             Threading.Thread.Sleep(10)
         Loop
     End Sub
+End Module
+
+''' <summary>
+''' Reads back what the program wrote, through the audio library it plays with.
+''' </summary>
+Module AudioCheck
+    ''' <summary>
+    ''' The highest left and right sample of a file between two times, in seconds.
+    ''' </summary>
+    Public Function PeakLevels(ByVal FilePath As String, ByVal FromSec As Double, ByVal ToSec As Double) As Integer()
+        Dim Handle As Integer = BASSMain.BASS_StreamCreateFileEX(0, FilePath, 0, 0, BASS_STREAM_DECODE)
+        Assert.NotEqual(0, Handle)
+        BASSMain.BASS_ChannelSetPosition(Handle, BASSMain.BASS_ChannelSeconds2Bytes(Handle, FromSec), 0)
+        Dim Bytes As Integer = CInt(BASSMain.BASS_ChannelSeconds2Bytes(Handle, ToSec - FromSec))
+        Dim Buffer As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Bytes)
+        Dim Got As Integer = BASSMain.BASS_ChannelGetData(Handle, Buffer, Bytes)
+        Dim Samples(Math.Max(Got \ 2, 1) - 1) As Short
+        Runtime.InteropServices.Marshal.Copy(Buffer, Samples, 0, Got \ 2)
+        Runtime.InteropServices.Marshal.FreeHGlobal(Buffer)
+        BASSMain.BASS_StreamFree(Handle)
+        Dim Peaks(1) As Integer
+        For i As Integer = 0 To Got \ 2 - 1
+            Peaks(i Mod 2) = Math.Max(Peaks(i Mod 2), Math.Abs(CInt(Samples(i))))
+        Next
+        Return Peaks
+    End Function
 End Module
