@@ -522,6 +522,8 @@ Partial Public Class frmPlayer
     End Sub
 
     Private Sub SaveAsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SaveAsToolStripMenuItem.Click
+        ' The dialog is shared with the export, so a name left from there is not offered.
+        SaveFileDialog1.FileName = ""
         SaveFileDialog1.AddExtension = True
         SaveFileDialog1.DefaultExt = ProjectsExtension
         SaveFileDialog1.Filter = "JamApp projects|*" & ProjectsExtension
@@ -539,6 +541,7 @@ Partial Public Class frmPlayer
         ExportDialogShown = True
         StopPlaybackOrRecording()
 
+        SaveFileDialog1.FileName = ""
         SaveFileDialog1.AddExtension = True
         SaveFileDialog1.DefaultExt = "wma"
         SaveFileDialog1.Filter = "Windows Media Audio|*.wma"

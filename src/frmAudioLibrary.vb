@@ -30,7 +30,7 @@ Public Class frmAudioLibrary
             Dim MyFiles() As String
             Dim i As Integer
 
-            If Not ThreadEnded Then
+            If ThreadEnded Then
                 'Get a list of all the files dragged in.
                 MyFiles = CType(e.Data.GetData(DataFormats.FileDrop), String())
 
@@ -38,7 +38,6 @@ Public Class frmAudioLibrary
                 ScanExtraFiles.AddRange(MyFiles)
 
                 wThread = Nothing
-                ThreadEnded = False
 
                 ScanNewFiles()
             End If
@@ -172,6 +171,7 @@ Public Class frmAudioLibrary
             End If
             ' ThreadEnded also goes back to True on abort, so a later scan can still start.
             ThreadEnded = True
+            wThread = Nothing
 
         Catch ex As ThreadAbortException
             ThreadEnded = True

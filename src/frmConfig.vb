@@ -44,6 +44,15 @@ Public Class frmConfig
             ' list index.
             ListBox3.SelectedIndex = IIf(wIndex = -1, -1, wIndex - 1)
         End If
+
+        ' Input devices are listed from BASS record device 0, so list index i is device i.
+        wIndex = 0
+        Do While BASSMain.BASS_RecordGetDeviceInfo(wIndex, dInfo) <> 0
+            ListBox2.Items.Add(Marshal.PtrToStringAnsi(dInfo.name))
+            wIndex += 1
+        Loop
+        On Error Resume Next
+        ListBox2.SelectedItem = App.AudioSettings.RecDeviceName
     End Sub
     Private Sub SetScanDirs(ByVal wPaths As String)
         Dim wArr() As String
@@ -140,7 +149,7 @@ Public Class frmConfig
             If OutputTestStream = 0 Then
                 ' The test stream is created once and kept until the form closes; later clicks
                 ' stop it and replay it from the start.
-                OutputTestStream = BASSMain.BASS_StreamCreateFileEX(0, My.Settings.SoundTestAudioFile, 0, 0, 0)
+                OutputTestStream = BASSMain.BASS_StreamCreateFileEX(0, UTIL_GetAbsolutePath(My.Settings.SoundTestAudioFile), 0, 0, 0)
             Else
                 BASSMain.BASS_ChannelStop(OutputTestStream)
             End If

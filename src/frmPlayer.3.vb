@@ -63,11 +63,15 @@ Partial Public Class frmPlayer
         Try
             ApplicationClass.BannerFile = IO.Path.GetTempFileName
             Dim wc As New WebClient
-            wc.DownloadFileAsync(New Uri("http://www.vendor.example/links/jamapp/ad-eng1.php"), ApplicationClass.BannerFile)
+            wc.DownloadFileAsync(New Uri(My.Settings.BannerURL), ApplicationClass.BannerFile)
             AddHandler wc.DownloadFileCompleted, AddressOf BannerDownloaded
         Catch ex As Exception
 
         End Try
+    End Sub
+    Private Sub TimerWelcome_Tick(sender As Object, e As EventArgs) Handles TimerWelcome.Tick
+        TimerWelcome.Enabled = False
+        ParseBannerFile()
     End Sub
     Private Sub BannerDownloaded(sender As Object, e As AsyncCompletedEventArgs)
         Try

@@ -5,8 +5,8 @@ Partial Public Class frmPlayer
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         ' Releasing the owned windows (the library) makes Mono lay the form out again. Run from the
-        ' finalizer, that layout can meet fonts already finalized and throw, so none is done while
-        ' the form goes away.
+        ' finalizer, that layout can meet GDI+ objects already finalized and throw, so none is done
+        ' while the form goes away.
         Me.SuspendLayout()
         Try
             If disposing AndAlso components IsNot Nothing Then

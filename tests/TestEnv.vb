@@ -57,6 +57,7 @@ Module TestApp
             .SnapshotCachePath = Root & "\SnapshotCache"
             .DefaultPlaylist = Root & "\default.m3u"
             .SettingsPath = Root
+            .BannerURL = New Uri(IO.Path.Combine(Root, "no-banner.html")).AbsoluteUri
         End With
         IO.Directory.CreateDirectory(Root & "\Music")
         StartWav = Root & "\Music\start.wav"

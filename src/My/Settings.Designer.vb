@@ -214,6 +214,18 @@ Namespace My
         
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute(Global.JamApp.ApplicationClass.BannerURL)>  _
+        Public Property BannerURL() As String
+            Get
+                Return CType(Me("BannerURL"),String)
+            End Get
+            Set
+                Me("BannerURL") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.DefaultSettingValueAttribute("{AppExe}\Demo Music\")>  _
         Public Property DemoFolder() As String
             Get

@@ -12,7 +12,7 @@
 ' (BASS_STREAMPROC_END) ends the stream. Samples inside the chain are Single at 16-bit scale.
 
 Namespace AIStreamEngine
-    ''' <summary>A plain empty form.</summary>
+    ' A plain empty form.
     Public Class Form1
         Inherits System.Windows.Forms.Form
         Public Sub New()
@@ -22,7 +22,7 @@ Namespace AIStreamEngine
 End Namespace
 
 Namespace AIStreamEngine.ML
-    ''' <summary>The separation model: a plain stand-in that always loads.</summary>
+    ' The separation model: a plain stand-in that always loads.
     Public Class OpenVINOModelWrapper
         Public errorMessage As String = ""
     End Class
@@ -37,7 +37,7 @@ Namespace AIStreamEngine.DataFlow
         Public SamplePos As Long        ' in sample frames
     End Class
 
-    ''' <summary>A link of the chain: gives interleaved frames pulled from its parent.</summary>
+    ' A link of the chain: gives interleaved frames pulled from its parent.
     Public MustInherit Class AudioStream
         Protected Parent As AudioStream
         Public Sub SetParentStream(parent As AudioStream)
@@ -57,20 +57,18 @@ Namespace AIStreamEngine.DataFlow
         End Sub
     End Class
 
-    ''' <summary>
-    ''' The stem splitter: 8 channels out, four stereo stems (0 voice, 1 drums, 2 bass, 3 other), by a
-    ''' crude split whose parts add back up to the input. Short-time spectra (2048 frames, sqrt-Hann
-    ''' windows, hop 1024, so the overlap-add rebuilds the input exactly) are split per bin by masks
-    ''' that sum to 1: bass = below 120..200 Hz; voice = the centre (L and R alike) of 150..5000 Hz;
-    ''' drums = what is left above 4..6 kHz, and bins whose level jumps (onsets); other = the rest.
-    ''' With Bypass on, the mask is all voice: stem 0 is the input untouched (DownMix then mixes at
-    ''' unity). Its output runs in step with its input (the analysis delay is read ahead).
-    ''' </summary>
+    ' The stem splitter: 8 channels out, four stereo stems (0 voice, 1 drums, 2 bass, 3 other), by a
+    ' crude split whose parts add back up to the input. Short-time spectra (2048 frames, sqrt-Hann
+    ' windows, hop 1024, so the overlap-add rebuilds the input exactly) are split per bin by masks
+    ' that sum to 1: bass = below 120..200 Hz; voice = the centre (L and R alike) of 150..5000 Hz;
+    ' drums = what is left above 4..6 kHz, and bins whose level jumps (onsets); other = the rest.
+    ' With Bypass on, the mask is all voice: stem 0 is the input untouched (DownMix then mixes at
+    ' unity). Its output runs in step with its input (the analysis delay is read ahead).
     Public Class TensorFlowModelStream
         Inherits AudioStream
         Private Const N = 2048, H = 1024
         Private Shared ReadOnly Wnd() As Single = Enumerable.Range(0, N).Select(Function(i) CSng(Math.Sqrt(0.5 - 0.5 * Math.Cos(2 * Math.PI * i / N)))).ToArray()
-        Private _bypass As Boolean
+        Public Bypass As Boolean                                        ' read at each hop
         Friend LastBypassed As Boolean
         Private InL(N - 1), InR(N - 1), PrevMag(N \ 2), Out(-1) As Single, Acc(N * 8 - 1) As Double
         Private OutLen, Discard As Integer, InReal, OutDone As Long, InEnded As Boolean
@@ -78,14 +76,6 @@ Namespace AIStreamEngine.DataFlow
         Public Sub New()
             Reset()
         End Sub
-        Public Property Bypass As Boolean
-            Get
-                Return Threading.Volatile.Read(_bypass)
-            End Get
-            Set(value As Boolean)
-                Threading.Volatile.Write(_bypass, value)
-            End Set
-        End Property
         Public Overrides ReadOnly Property OutputFormat As StreamFormat
             Get
                 Return New StreamFormat With {.Channels = 8}
@@ -187,64 +177,38 @@ Namespace AIStreamEngine.DataFlow
         End Function
     End Class
 
-    ''' <summary>
-    ''' Mixes stereo pairs (stems) down to stereo, each at its level (0..1) and balance (-1 left ..
-    ''' 1 right, 0 unchanged: the other side is turned down). Changes take effect on the next block.
-    ''' </summary>
+    ' Mixes stereo pairs (stems) down to stereo, each at its level (0..1) and balance (-1 left ..
+    ' 1 right, 0 unchanged: the other side is turned down). Changes take effect on the next block.
     Public Class DownMix
         Inherits AudioStream
-        Private ReadOnly Lk As New Object
-        Private _in As Integer = 8, _lvl() As Double = {1, 1, 1, 1}, _bal() As Double = {0, 0, 0, 0}
-        Public Property InputChannels As Integer
-            Get
-                Return _in
-            End Get
-            Set(value As Integer)
-                SyncLock Lk
-                    Dim old = _lvl.Length
-                    _in = value : Array.Resize(_lvl, value \ 2) : Array.Resize(_bal, value \ 2)
-                    For s = old To _lvl.Length - 1 : _lvl(s) = 1 : Next
-                End SyncLock
-            End Set
-        End Property
+        ' Replaced whole on a change, so a block being mixed sees one consistent set (thread-safe).
+        Private _lvl() As Double = {1, 1, 1, 1}, _bal() As Double = {0, 0, 0, 0}
+        Public Property InputChannels As Integer = 8                    ' stems = InputChannels / 2, up to 4
         Public Property ChannelLevel(stem As Integer) As Double
             Get
-                SyncLock Lk
-                    Return _lvl(stem)
-                End SyncLock
+                Return _lvl(stem)
             End Get
             Set(value As Double)
-                SyncLock Lk
-                    _lvl(stem) = value
-                End SyncLock
+                Dim a = CType(_lvl.Clone(), Double()) : a(stem) = value : _lvl = a
             End Set
         End Property
-        ''' <summary>Read whole (a copy), changed and written back.</summary>
+        ' Read whole (a copy), changed and written back.
         Public Property ChannelBalance As Double()
             Get
-                SyncLock Lk
-                    Return CType(_bal.Clone(), Double())
-                End SyncLock
+                Return CType(_bal.Clone(), Double())
             End Get
             Set(value As Double())
-                SyncLock Lk
-                    Array.Copy(value, _bal, Math.Min(value.Length, _bal.Length))
-                End SyncLock
+                _bal = CType(value.Clone(), Double())
             End Set
         End Property
         Friend Overrides Function Read(buf() As Single, frames As Integer) As Integer
-            Dim nch As Integer, lvl(), bal() As Double
-            SyncLock Lk
-                nch = _in : lvl = CType(_lvl.Clone(), Double()) : bal = CType(_bal.Clone(), Double())
-            End SyncLock
-            Dim inp(frames * nch - 1) As Single, n = Parent.Read(inp, frames)
-            Dim tf = TryCast(Parent, TensorFlowModelStream)
-            If tf IsNot Nothing AndAlso tf.LastBypassed Then lvl = lvl.Select(Function(x) 1.0).ToArray() : bal = New Double(bal.Length - 1) {}
+            Dim nch = InputChannels, lvl = _lvl, bal = _bal, inp(frames * nch - 1) As Single, n = Parent.Read(inp, frames)
+            Dim tf = TryCast(Parent, TensorFlowModelStream), unity = tf IsNot Nothing AndAlso tf.LastBypassed
             For i = 0 To n - 1
                 Dim l = 0.0, r = 0.0
-                For s = 0 To nch \ 2 - 1
-                    l += inp(i * nch + s * 2) * lvl(s) * If(bal(s) > 0, 1 - bal(s), 1)
-                    r += inp(i * nch + s * 2 + 1) * lvl(s) * If(bal(s) < 0, 1 + bal(s), 1)
+                For s = 0 To Math.Min(nch \ 2, 4) - 1
+                    Dim g = If(unity, 1, lvl(s)), b = If(unity, 0, bal(s))
+                    l += inp(i * nch + s * 2) * g * If(b > 0, 1 - b, 1) : r += inp(i * nch + s * 2 + 1) * g * If(b < 0, 1 + b, 1)
                 Next
                 buf(i * 2) = CSng(l) : buf(i * 2 + 1) = CSng(r)
             Next
@@ -254,7 +218,7 @@ Namespace AIStreamEngine.DataFlow
 End Namespace
 
 Namespace AIStreamEngine.DataFlow.Media
-    ''' <summary>A file decoded through the BASS stand-in (a decoding file stream), stereo.</summary>
+    ' A file decoded through the BASS stand-in (a decoding file stream), stereo.
     Public Class BassFileStream
         Inherits AudioStream
         Private ReadOnly Handle As Integer
@@ -281,7 +245,7 @@ Namespace AIStreamEngine.DataFlow.Media
 End Namespace
 
 Namespace AIStreamEngine.BassExtensions
-    ''' <summary>A decoding BASS channel (streamHandle) of length frames pulled from parent (see the seam above).</summary>
+    ' A decoding BASS channel (streamHandle) of length frames pulled from parent (see the seam above).
     Public Class StemSeparationStream_v1
         Private Delegate Function StreamProc(handle As Integer, buffer As IntPtr, length As Integer, user As IntPtr) As Integer
         Public ReadOnly streamHandle As Integer

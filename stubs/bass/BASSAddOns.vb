@@ -2,9 +2,9 @@
 ' bassmix.dll (module BASSmix), bass_fx.dll (module BASS_FX) and basswma.dll (module BASSWMA).
 ' The work is done by the engine in Engine.vb.
 
-''' <summary>Mixers: a mixer's data is the sum of its sources' data.</summary>
+' Mixers: a mixer's data is the sum of its sources' data.
 Public Module BASSmix
-    ''' <summary>flags: &amp;H200000 decode (data only when pulled), &amp;H20000 non-stop (silence when the sources have none).</summary>
+    ' flags: &H200000 decode (data only when pulled), &H20000 non-stop (silence when the sources have none).
     Public Function BASS_Mixer_StreamCreate(freq As Integer, chans As Integer, flags As Integer) As Integer
         SyncLock Lk
             Return Register(New MixerChan, flags)
@@ -29,14 +29,14 @@ Public Module BASSmix
     End Function
 End Module
 
-''' <summary>Tempo streams.</summary>
+' Tempo streams.
 Public Module BASS_FX
     Public Function BASS_FX_GetVersion() As Integer
         Return &H2040C00
     End Function
 
-    ''' <summary>A tempo stream on a decoding channel; BASS_ATTRIB_TEMPO (&amp;H10000) and
-    ''' BASS_ATTRIB_TEMPO_PITCH (&amp;H10001) change it. Freeing it leaves the source.</summary>
+    ' A tempo stream on a decoding channel; BASS_ATTRIB_TEMPO (&H10000) and
+    ' BASS_ATTRIB_TEMPO_PITCH (&H10001) change it. Freeing it leaves the source.
     Public Function BASS_FX_TempoCreate(chan As Integer, flags As Integer) As Integer
         SyncLock Lk
             Dim c = Find(chan)
@@ -47,8 +47,8 @@ Public Module BASS_FX
     End Function
 End Module
 
-''' <summary>No WMA encoder can be had: the "encoder" writes the 16-bit PCM it is given into a RIFF
-''' WAV file under the name asked for, which BASS_StreamCreateFileEX reads back.</summary>
+' No WMA encoder can be had: the "encoder" writes the 16-bit PCM it is given into a RIFF
+' WAV file under the name asked for, which BASS_StreamCreateFileEX reads back.
 Public Module BASSWMA
     Public Function BASS_WMA_EncodeOpenFile(freq As Integer, chans As Integer, flags As Integer, bitrate As Integer, file As String) As Integer
         SyncLock Lk
@@ -68,7 +68,7 @@ Public Module BASSWMA
             If Not Encoders.TryGetValue(handle, w) Then Return Fail(ERR_HANDLE)
             If length > 0 Then
                 Dim b(length - 1) As Byte
-                Marshal.Copy(buffer, b, 0, length) : w.Write(b, length)
+                Marshal.Copy(buffer, b, 0, length) : w.Write(b)
             End If
             Return Ok()
         End SyncLock

@@ -15,7 +15,7 @@ Namespace BassStandIn
         Public ReadOnly Chans As New Dictionary(Of Integer, Chan)
         Public ReadOnly Fxs As New Dictionary(Of Integer, Proc)        ' DSP and FX handles
         Public ReadOnly Encoders As New Dictionary(Of Integer, WavWriter)
-        Public ReadOnly Config As New Dictionary(Of Integer, Integer) From {{0, 500}}
+        Public BufferMs As Integer = 500                               ' BASS_CONFIG_BUFFER
         <ThreadStatic> Public LastError As Integer
         Private LastHandle As Integer = &H10000
 
@@ -40,9 +40,7 @@ Namespace BassStandIn
             c.Handle = NewHandle() : c.Flags = flags : Chans(c.Handle) = c : Return Ok(c.Handle)
         End Function
         Function Clip(v As Double) As Short
-            If v >= 32767 Then Return 32767
-            If v <= -32768 Then Return -32768
-            Return CShort(v)
+            Return CShort(Math.Max(-32768, Math.Min(32767, v)))
         End Function
         ' The program's function pointers come from managed delegates: Mono hands back the original
         ' delegate, so it is rebuilt as the type asked for.
@@ -52,37 +50,25 @@ Namespace BassStandIn
         End Function
     End Module
 
-    ''' <summary>A first-in first-out queue of samples.</summary>
-    Friend Class ShortFifo
-        Private ReadOnly Q As New Queue(Of Short())
-        Private Head As Integer
-        Public Count As Integer
+    Friend Class ShortFifo : Inherits Queue(Of Short)
         Public Sub Add(a() As Short, n As Integer)
-            If n <= 0 Then Return
-            Dim c(n - 1) As Short : Array.Copy(a, c, n) : Q.Enqueue(c) : Count += n
+            For i = 0 To n - 1 : Enqueue(a(i)) : Next
         End Sub
         Public Function Take(buf() As Short, off As Integer, n As Integer) As Integer
-            Dim got = 0
-            While got < n AndAlso Q.Count > 0
-                Dim a = Q.Peek(), k = Math.Min(n - got, a.Length - Head)
-                Array.Copy(a, Head, buf, off + got, k) : Head += k : got += k
-                If Head = a.Length Then Q.Dequeue() : Head = 0
-            End While
-            Count -= got : Return got
+            n = Math.Min(n, Count)
+            For i = 0 To n - 1 : buf(off + i) = Dequeue() : Next
+            Return n
         End Function
-        Public Sub Clear()
-            Q.Clear() : Head = 0 : Count = 0
-        End Sub
     End Class
 
-    ''' <summary>A channel: its Fill gives raw frames, Read adds its DSPs and effects.</summary>
+    ' A channel: Fill gives its raw frames, Read adds its DSPs and effects.
     Friend MustInherit Class Chan
         Public Handle, Flags As Integer, Volume As Single = 1, Device As Integer = 1
-        Public Freq As Integer = Hz, Bpf As Integer = 4              ' bytes a frame
+        Public Freq As Integer = Hz, Bpf As Integer = 4                ' bytes a frame
         Public Mixer As MixerChan, Playing, Stopped As Boolean
         Public ReadOnly Procs As New List(Of Proc)                      ' highest priority first
         Public ReadOnly Queue As New ShortFifo                          ' rendered ahead for the device
-        Public Done As Long                                             ' frames handed out
+        Public Done As Long                                             ' frames handed out, or sought to
         Public ReadOnly Property Decode As Boolean
             Get
                 Return (Flags And &H200000) <> 0
@@ -101,8 +87,8 @@ Namespace BassStandIn
         Public Overridable Function Ended() As Boolean
             Return False
         End Function
-        Public Overridable Function Waiting() As Long
-            Return Queue.Count * 2
+        Public Overridable Function Waiting() As Long                  ' bytes
+            Return If(Length() >= 0, (Length() - Position()) * 4, Queue.Count * 2)
         End Function
 
         Public Function Read(buf() As Short, frames As Integer) As Integer
@@ -120,43 +106,36 @@ Namespace BassStandIn
             Return n
         End Function
 
-        ''' <summary>BASS_ChannelGetData: a length of 0 gives the bytes waiting.</summary>
+        ' BASS_ChannelGetData: a length of 0 gives the bytes waiting.
         Public Overridable Function GetData(ptr As IntPtr, bytes As Integer) As Integer
             If bytes = 0 Then Return Ok(CInt(Waiting()))
-            Dim buf((bytes \ 4) * 2 - 1) As Short
-            Dim n = Read(buf, bytes \ 4)
+            Dim buf((bytes \ 4) * 2 - 1) As Short, n = Read(buf, bytes \ 4)
             If n = 0 AndAlso Ended() Then Return Fail(ERR_ENDED, -1)
             If ptr <> IntPtr.Zero Then Marshal.Copy(buf, 0, ptr, n * 2)
             Return Ok(n * 4)
         End Function
     End Class
 
-    ''' <summary>A decoded file, held whole in memory.</summary>
+    ' A decoded file, held whole in memory.
     Friend Class FileChan : Inherits Chan
-        Public Data() As Short, Cur As Long
+        Public Data() As Short
         Protected Overrides Function Fill(buf() As Short, frames As Integer) As Integer
-            Dim n = CInt(Math.Min(frames, Length() - Cur))
-            Array.Copy(Data, Cur * 2, buf, 0, n * 2) : Cur += n : Return n
+            Dim n = CInt(Math.Min(frames, Length() - Done))
+            Array.Copy(Data, Done * 2, buf, 0, n * 2) : Return n
         End Function
         Public Overrides Function Length() As Long
             Return Data.Length \ 2
         End Function
-        Public Overrides Function Position() As Long
-            Return Cur
-        End Function
         Public Overrides Function Seek(frame As Long) As Boolean
             If frame > Length() Then Return False
-            Cur = frame : Return True
+            Done = frame : Return True
         End Function
         Public Overrides Function Ended() As Boolean
-            Return Cur >= Length()
-        End Function
-        Public Overrides Function Waiting() As Long
-            Return (Length() - Cur) * 4
+            Return Done >= Length()
         End Function
     End Class
 
-    ''' <summary>A push stream: hands out what BASS_StreamPutData queued, in order.</summary>
+    ' A push stream: hands out what BASS_StreamPutData queued, in order.
     Friend Class PushChan : Inherits Chan
         Public ReadOnly Q As New ShortFifo
         Public EndMark As Boolean
@@ -171,13 +150,11 @@ Namespace BassStandIn
         End Function
     End Class
 
-    ''' <summary>
-    ''' A user stream (BASS_StreamCreate with a STREAMPROC): its proc fills the buffer. The stand-in
-    ''' lets BASS_ChannelSetPosition set its position, which the proc reads back with
-    ''' BASS_ChannelGetPosition to know where to go on from (the seam to the AIStreamEngine stand-in).
-    ''' </summary>
+    ' A user stream (BASS_StreamCreate with a STREAMPROC) that its proc fills. The stand-in lets
+    ' BASS_ChannelSetPosition set its position, which the proc reads back with
+    ' BASS_ChannelGetPosition to know where to go on from: the seam to the AIStreamEngine stand-in.
     Friend Class UserChan : Inherits Chan
-        Public Proc As STREAMPROC, User As IntPtr, Cur As Long, EndMark As Boolean
+        Public Proc As STREAMPROC, User As IntPtr, EndMark As Boolean
         Protected Overrides Function Fill(buf() As Short, frames As Integer) As Integer
             If EndMark Then Return 0
             Dim pin = GCHandle.Alloc(buf, GCHandleType.Pinned), r As Integer
@@ -186,23 +163,18 @@ Namespace BassStandIn
             Finally
                 pin.Free()
             End Try
-            If r = -1 Then EndMark = True : Return 0
-            EndMark = (r And &H80000000) <> 0                       ' BASS_STREAMPROC_END
-            Dim n = Math.Min(frames, (r And &H7FFFFFFF) \ 4)
-            Cur += n : Return n
-        End Function
-        Public Overrides Function Position() As Long
-            Return Cur
+            EndMark = r = -1 OrElse (r And &H80000000) <> 0                ' BASS_STREAMPROC_END
+            Return If(r = -1, 0, Math.Min(frames, (r And &H7FFFFFFF) \ 4))
         End Function
         Public Overrides Function Seek(frame As Long) As Boolean
-            Cur = frame : EndMark = False : Return True
+            Done = frame : EndMark = False : Return True
         End Function
         Public Overrides Function Ended() As Boolean
             Return EndMark
         End Function
     End Class
 
-    ''' <summary>A mixer: the sum of its sources, each after its own DSPs, effects and volume.</summary>
+    ' A mixer: the sum of its sources, each after its own DSPs, effects and volume.
     Friend Class MixerChan : Inherits Chan
         Public ReadOnly Sources As New List(Of Chan)
         Protected Overrides Function Fill(buf() As Short, frames As Integer) As Integer
@@ -218,21 +190,18 @@ Namespace BassStandIn
         End Function
     End Class
 
-    ''' <summary>
-    ''' A tempo stream (BASS_FX_TempoCreate). Tempo 0 and pitch 0 hand the source through exactly.
-    ''' Otherwise a plain WSOLA stretch: Hann-windowed grains of N frames at a hop of N/2, each grain
-    ''' read at the pitch ratio, grain starts advancing through the source at the tempo ratio and
-    ''' moved by up to W frames to where the source best matches the previous grain's continuation.
-    ''' Its position is the source position.
-    ''' </summary>
+    ' A tempo stream (BASS_FX_TempoCreate). Tempo 0 and pitch 0 hand the source through exactly.
+    ' Otherwise a plain WSOLA stretch: Hann-windowed grains of N frames at a hop of N/2, each grain
+    ' read at the pitch ratio, grain starts advancing through the source at the tempo ratio and
+    ' moved by up to W frames to where the source best matches the previous grain's continuation.
+    ' Its position is the source position.
     Friend Class TempoChan : Inherits Chan
         Private Const N = 2048, H = N \ 2, W = 600, M = 512
         Private Shared ReadOnly Hann() As Single = Enumerable.Range(0, N).Select(Function(j) CSng(0.5 - 0.5 * Math.Cos(2 * Math.PI * j / N))).ToArray()
         Public Src As Chan, Tempo, Pitch As Single
         Private Win(32767) As Short, WinStart As Long, WinLen As Integer   ' source frames held
         Private At As Double, PrevG As Double = Double.NaN, SrcDone As Boolean  ' At: source frame of the play head
-        Private Ola(N * 2 - 1) As Single
-        Private ReadOnly OutQ As New ShortFifo
+        Private ReadOnly Ola(N * 2 - 1) As Single, OutQ As New ShortFifo
 
         Public Overrides Function Length() As Long
             Return Src.Length()
@@ -301,22 +270,19 @@ Namespace BassStandIn
                     Ola(j * 2) += CSng(w * (Win(k) * (1 - fr) + Win(k + 2) * fr))
                     Ola(j * 2 + 1) += CSng(w * (Win(k + 1) * (1 - fr) + Win(k + 3) * fr))
                 Next
-                Dim o(H * 2 - 1) As Short
-                For i = 0 To H * 2 - 1 : o(i) = Clip(Ola(i)) : Next
+                For i = 0 To H * 2 - 1 : OutQ.Enqueue(Clip(Ola(i))) : Next
                 Array.Copy(Ola, H * 2, Ola, 0, H * 2) : Array.Clear(Ola, H * 2, H * 2)
-                OutQ.Add(o, H * 2) : PrevG = g : At += H * t
+                PrevG = g : At += H * t
                 Trim(CLng(Math.Floor(Math.Min(At - W, g + H * r))) - 1)
             End While
             Return OutQ.Take(buf, 0, frames * 2) \ 2
         End Function
     End Class
 
-    ''' <summary>
-    ''' A record channel: its data grows in real time from its start, the samples of the WAV file
-    ''' named by BASS_STUB_INPUT_WAV (silence when none is named, or past its end).
-    ''' </summary>
+    ' A record channel: its data grows in real time from its start, the samples of the WAV file
+    ' named by BASS_STUB_INPUT_WAV (silence when none is named, or past its end).
     Friend Class RecChan : Inherits Chan
-        Public Data() As Short, Taken As Long, StopAt As Long = -1
+        Public Data() As Short, StopAt As Long = -1
         Public ReadOnly Clock As Stopwatch = Stopwatch.StartNew()
         Protected Overrides Function Fill(buf() As Short, frames As Integer) As Integer
             Return 0
@@ -324,22 +290,19 @@ Namespace BassStandIn
         Public Function Made() As Long
             Return If(StopAt >= 0, StopAt, CLng(Clock.Elapsed.TotalSeconds * Freq))
         End Function
-        Public Overrides Function Position() As Long
-            Return Taken
-        End Function
         Public Overrides Function GetData(ptr As IntPtr, bytes As Integer) As Integer
-            Dim n = CInt(Math.Min(If(bytes = 0, Integer.MaxValue, bytes \ Bpf), Made() - Taken))
+            Dim n = CInt(Math.Min(If(bytes = 0, Integer.MaxValue, bytes \ Bpf), Made() - Done))
             If bytes = 0 Then Return Ok(n * Bpf)
             If ptr <> IntPtr.Zero AndAlso n > 0 Then
-                Dim nch = Bpf \ 2, s(n * nch - 1) As Short, off = Taken * nch
+                Dim nch = Bpf \ 2, s(n * nch - 1) As Short, off = Done * nch
                 If Data IsNot Nothing AndAlso off < Data.Length Then Array.Copy(Data, off, s, 0, Math.Min(s.Length, Data.Length - off))
                 Marshal.Copy(s, 0, ptr, s.Length)
             End If
-            Taken += n : Return Ok(n * Bpf)
+            Done += n : Return Ok(n * Bpf)
         End Function
     End Class
 
-    ''' <summary>A DSP or effect on a channel; all share one priority order.</summary>
+    ' A DSP or effect on a channel; all share one priority order.
     Friend MustInherit Class Proc
         Public Handle, Priority As Integer, Owner As Chan
         Public MustOverride Sub Run(c As Chan, buf() As Short, ptr As IntPtr, frames As Integer)
@@ -347,7 +310,7 @@ Namespace BassStandIn
         End Sub
     End Class
 
-    ''' <summary>The program's DSP function, called with the channel handle and its user value.</summary>
+    ' The program's DSP function, called with the channel handle and its user value.
     Friend Class DspEntry : Inherits Proc
         Public Fn As DSPPROC, User As Integer
         Public Overrides Sub Run(c As Chan, buf() As Short, ptr As IntPtr, frames As Integer)
@@ -355,30 +318,24 @@ Namespace BassStandIn
         End Sub
     End Class
 
-    ''' <summary>Parametric EQ (DX8 PARAMEQ): centre Hz, bandwidth in semitones, gain dB.</summary>
+    ' Parametric EQ (DX8 PARAMEQ): centre Hz, bandwidth in semitones, gain dB.
     Friend Class EqFx : Inherits Proc
         Private L, R As BiQuadFilter, Gain As Single
-        Public Sub New()
-            SetEq(8000, 12, 0)
-        End Sub
-        Private Sub SetEq(centre As Single, semitones As Single, dB As Single)
-            Dim n = Math.Pow(2, Math.Max(semitones, 1) / 12), q = CSng(Math.Sqrt(n) / (n - 1))
-            centre = Math.Min(Math.Max(centre, 20), Hz * 0.45F) : Gain = dB
-            L = BiQuadFilter.PeakingEQ(Hz, centre, q, dB) : R = BiQuadFilter.PeakingEQ(Hz, centre, q, dB)
-        End Sub
         Public Overrides Sub SetParams(ptr As IntPtr)
             Dim p = Marshal.PtrToStructure(Of BASSMain.BASS_DX8_PARAMEQ)(ptr)
-            SetEq(p.fCenter, p.fBandwidth, p.fGain)
+            Dim n = Math.Pow(2, Math.Max(p.fBandwidth, 1) / 12), q = CSng(Math.Sqrt(n) / (n - 1))
+            Dim centre = Math.Min(Math.Max(p.fCenter, 20), Hz * 0.45F)
+            Gain = p.fGain : L = BiQuadFilter.PeakingEQ(Hz, centre, q, Gain) : R = BiQuadFilter.PeakingEQ(Hz, centre, q, Gain)
         End Sub
         Public Overrides Sub Run(c As Chan, buf() As Short, ptr As IntPtr, frames As Integer)
-            If Gain = 0 Then Return
+            If Gain = 0 Then Return                                     ' also before parameters are set
             For i = 0 To frames * 2 - 1 Step 2
                 buf(i) = Clip(L.Transform(buf(i))) : buf(i + 1) = Clip(R.Transform(buf(i + 1)))
             Next
         End Sub
     End Class
 
-    ''' <summary>Echo (DX8 ECHO): wet/dry mix %, feedback %, left/right delay ms, pan delay swaps sides.</summary>
+    ' Echo (DX8 ECHO): wet/dry mix %, feedback %, left/right delay ms, pan delay swaps sides.
     Friend Class EchoFx : Inherits Proc
         Private P As New BASSMain.BASS_DX8_ECHO With {.fWetDryMix = 50, .fFeedback = 50, .fLeftDelay = 500, .fRightDelay = 500}
         Private DL(), DR() As Single, IL, IR As Integer
@@ -401,10 +358,8 @@ Namespace BassStandIn
         End Sub
     End Class
 
-    ''' <summary>
-    ''' Reverb (DX8 REVERB): input gain dB, reverb mix dB, reverb time ms, high-frequency ratio.
-    ''' Per side four damped comb filters, tuned to the reverb time, then two all-passes.
-    ''' </summary>
+    ' Reverb (DX8 REVERB): input gain dB, reverb mix dB, reverb time ms, high-frequency ratio.
+    ' Per side four damped comb filters, tuned to the reverb time, then two all-passes.
     Friend Class ReverbFx : Inherits Proc
         Private P As New BASSMain.BASS_DX8_REVERB With {.fReverbTime = 1000, .fHighFreqRTRatio = 0.001F}
         Private Shared ReadOnly Lens() As Integer = {1116, 1188, 1277, 1356, 556, 441}
@@ -418,17 +373,16 @@ Namespace BassStandIn
         Public Overrides Sub Run(c As Chan, buf() As Short, ptr As IntPtr, frames As Integer)
             Dim gIn = Math.Pow(10, P.fInGain / 20), gMix = Math.Pow(10, P.fReverbMix / 20)
             Dim t = Math.Max(P.fReverbTime, 1) / 1000, damp = 0.5 * (1 - Math.Min(Math.Max(P.fHighFreqRTRatio, 0.001), 0.999))
-            Dim g(11) As Double
-            For k = 0 To 11 : g(k) = Math.Pow(10, -3 * Lines(k).Length / (t * Hz)) : Next
+            Dim g = Lines.Select(Function(l) Math.Pow(10, -3 * l.Length / (t * Hz))).ToArray()
             For i = 0 To frames * 2 - 1
                 Dim s = (i And 1) * 6, x = buf(i) * gIn, wet = 0.0
-                For k = s To s + 3
+                For k = s To s + 3                                          ' combs
                     Dim y = Lines(k)(Idx(k))
                     Lp(k) = y + (Lp(k) - y) * damp
                     Lines(k)(Idx(k)) = CSng(x * (1 - g(k)) + Lp(k) * g(k)) : Idx(k) = (Idx(k) + 1) Mod Lines(k).Length
                     wet += y / 4
                 Next
-                For k = s + 4 To s + 5
+                For k = s + 4 To s + 5                                      ' all-passes
                     Dim b = Lines(k)(Idx(k))
                     Lines(k)(Idx(k)) = CSng(wet + b * 0.5) : Idx(k) = (Idx(k) + 1) Mod Lines(k).Length
                     wet = b - wet * 0.5
@@ -438,7 +392,7 @@ Namespace BassStandIn
         End Sub
     End Class
 
-    ''' <summary>A RIFF WAV file of 16-bit PCM, kept valid after every write.</summary>
+    ' A RIFF WAV file of 16-bit PCM, kept valid after every write.
     Friend Class WavWriter
         Private ReadOnly Fs As FileStream
         Private Bytes As Long
@@ -449,8 +403,8 @@ Namespace BassStandIn
             w.Write(1S) : w.Write(CShort(nch)) : w.Write(freq) : w.Write(freq * nch * 2) : w.Write(CShort(nch * 2)) : w.Write(16S)
             w.Write("data".ToCharArray()) : w.Write(0) : w.Flush()
         End Sub
-        Public Sub Write(b() As Byte, n As Integer)
-            Fs.Seek(0, SeekOrigin.End) : Fs.Write(b, 0, n) : Bytes += n
+        Public Sub Write(b() As Byte)
+            Fs.Seek(0, SeekOrigin.End) : Fs.Write(b, 0, b.Length) : Bytes += b.Length
             Fs.Position = 4 : Fs.Write(BitConverter.GetBytes(CInt(36 + Bytes)), 0, 4)
             Fs.Position = 40 : Fs.Write(BitConverter.GetBytes(CInt(Bytes)), 0, 4) : Fs.Flush()
         End Sub
@@ -459,11 +413,11 @@ Namespace BassStandIn
         End Sub
     End Class
 
-    ''' <summary>Decodes WAV (RIFF, whatever the extension) and MP3 (NLayer) files.</summary>
+    ' Decodes WAV (RIFF, whatever the extension) and MP3 (NLayer) files.
     Friend Module Decoder
-        Private ReadOnly Cache As New Dictionary(Of String, Tuple(Of Date, Short()))
+        Private ReadOnly Cache As New Dictionary(Of String, Tuple(Of Date, Short()))   ' the last few files
 
-        ''' <summary>The file as 16-bit stereo at 44100 Hz; Nothing, with the error code set, when it can't be read.</summary>
+        ' The file as 16-bit stereo at 44100 Hz; Nothing, with the error code set, when it can't be read.
         Function Load(path As String) As Short()
             If String.IsNullOrEmpty(path) OrElse Not File.Exists(path) Then Fail(ERR_FILEOPEN) : Return Nothing
             Dim key = IO.Path.GetFullPath(path), stamp = File.GetLastWriteTimeUtc(path), hit As Tuple(Of Date, Short()) = Nothing
@@ -480,7 +434,7 @@ Namespace BassStandIn
             Return data
         End Function
 
-        ''' <summary>Interleaved samples scaled to ±1 at the file's own rate and channel count.</summary>
+        ' Interleaved samples scaled to ±1 at the file's own rate and channel count.
         Function LoadRaw(path As String, ByRef freq As Integer, ByRef nch As Integer) As Single()
             Try
                 Dim b = File.ReadAllBytes(path)
@@ -489,8 +443,7 @@ Namespace BassStandIn
                     freq = mf.SampleRate : nch = mf.Channels
                     Dim all As New List(Of Single), chunk(16383) As Single, n As Integer
                     Do
-                        n = mf.ReadSamples(chunk, 0, chunk.Length)
-                        For i = 0 To n - 1 : all.Add(chunk(i)) : Next
+                        n = mf.ReadSamples(chunk, 0, chunk.Length) : all.AddRange(chunk.Take(n))
                     Loop While n > 0
                     Return If(all.Count > 0 AndAlso freq > 0, all.ToArray(), Nothing)
                 End Using
@@ -499,6 +452,7 @@ Namespace BassStandIn
             End Try
         End Function
 
+        ' PCM of 8, 16, 24 or 32 bits, or 32-bit float.
         Private Function ParseWav(b() As Byte, ByRef freq As Integer, ByRef nch As Integer) As Single()
             Dim p = 12, fmt = 0, bits = 0
             While p + 8 <= b.Length
@@ -506,8 +460,9 @@ Namespace BassStandIn
                 If id = "fmt " Then
                     fmt = BitConverter.ToUInt16(b, q0) : nch = BitConverter.ToInt16(b, q0 + 2)
                     freq = BitConverter.ToInt32(b, q0 + 4) : bits = BitConverter.ToInt16(b, q0 + 14)
-                    If fmt = &HFFFE Then fmt = BitConverter.ToUInt16(b, q0 + 24)
+                    If fmt = &HFFFE Then fmt = BitConverter.ToUInt16(b, q0 + 24)   ' WAVE_FORMAT_EXTENSIBLE
                 ElseIf id = "data" AndAlso bits > 0 AndAlso nch > 0 Then
+                    ' A size that is unset or runs past the end (a file still being written) means "to the end".
                     Dim len = If(size <= 0 OrElse q0 + size > b.Length, b.Length - q0, size), bps = bits \ 8
                     Dim s((len \ (bps * nch)) * nch - 1) As Single
                     For i = 0 To s.Length - 1
@@ -527,45 +482,36 @@ Namespace BassStandIn
             Return Nothing
         End Function
 
-        ''' <summary>Linear resampling and channel mapping to 16-bit samples (mono out averages the first two).</summary>
+        ' Linear resampling to 16-bit samples; mono in feeds both sides, mono out takes the left.
         Function Convert(src() As Single, inRate As Integer, inCh As Integer, outRate As Integer, outCh As Integer) As Short()
-            Dim frames = src.Length \ inCh, outFrames = CLng(Math.Floor(frames * CDbl(outRate) / inRate))
-            Dim o(CInt(outFrames * outCh) - 1) As Short
-            For f = 0L To outFrames - 1
+            Dim frames = src.Length \ inCh, outFrames = CInt(Math.Floor(frames * CDbl(outRate) / inRate))
+            Dim o(outFrames * outCh - 1) As Short
+            For f = 0 To outFrames - 1
                 Dim x = f * CDbl(inRate) / outRate, i = CInt(Math.Floor(x)), fr = x - i, j = Math.Min(i + 1, frames - 1)
                 For c = 0 To outCh - 1
-                    Dim a, b As Double
-                    If outCh = 1 AndAlso inCh > 1 Then
-                        a = (src(i * inCh) + src(i * inCh + 1)) / 2 : b = (src(j * inCh) + src(j * inCh + 1)) / 2
-                    Else
-                        Dim k = Math.Min(c, inCh - 1) : a = src(i * inCh + k) : b = src(j * inCh + k)
-                    End If
-                    o(CInt(f) * outCh + c) = Clip((a + (b - a) * fr) * 32768)
+                    Dim k = Math.Min(c, inCh - 1), a = src(i * inCh + k), b = src(j * inCh + k)
+                    o(f * outCh + c) = Clip((a + (b - a) * fr) * 32768.0)
                 Next
             Next
             Return o
         End Function
     End Module
 
-    ''' <summary>
-    ''' The stand-in output and input devices. Output: device 0 "No sound" and device 1 "Stand-in
-    ''' output". A thread pulls every played channel in real time, in 50 ms blocks (one block
-    ''' ahead), and, when BASS_STUB_OUTPUT_WAV is set, writes the sum to that WAV file.
-    ''' Input: device 0 "Stand-in input".
-    ''' </summary>
+    ' The stand-in devices. Output: device 0 "No sound" and device 1 "Stand-in output"; a thread
+    ' pulls every played channel in real time, in 50 ms blocks (one block ahead), and, when
+    ' BASS_STUB_OUTPUT_WAV is set, writes their sum to that WAV file. Input: device 0 "Stand-in input".
     Friend Module Dev
         Public Const Block As Integer = 2205
         Public ReadOnly Inited(1) As Boolean
-        Public Current As Integer = -1, Started As Boolean = True, RecInited As Boolean, InitFlags As Integer
+        Public Current As Integer = -1, Started As Boolean = True, RecInited As Boolean
         Private Th As Thread, Out As WavWriter, OutTried As Boolean
-        Private ReadOnly Names As IntPtr() = {"No sound", "", "Stand-in output", "standin", "Stand-in input", "standin"}.Select(Function(s) Marshal.StringToHGlobalAnsi(s)).ToArray()
+        Private ReadOnly Names As IntPtr() = {"No sound", "Stand-in output", "Stand-in input"}.Select(Function(s) Marshal.StringToHGlobalAnsi(s)).ToArray()
 
-        ''' <summary>Fills a BASS_DEVICEINFO; kind 0 output, 1 input.</summary>
-        Function Info(kind As Integer, d As Integer, ByRef di As BASSMain.BASS_DEVICEINFO) As Integer
-            If kind = 0 AndAlso (d < 0 OrElse d > 1) OrElse kind = 1 AndAlso d <> 0 Then Return Fail(23)
-            Dim k = If(kind = 0, d, 2) * 2
-            di.name = Names(k) : di.driver = Names(k + 1)
-            di.flags = 1 Or If(kind = 1 OrElse d = 1, 2, 0) Or If(If(kind = 0, Inited(d), RecInited), 4, 0)   ' ENABLED, DEFAULT, INIT
+        ' Fills a BASS_DEVICEINFO of output (input False) or input device d.
+        Function Info(input As Boolean, d As Integer, ByRef di As BASSMain.BASS_DEVICEINFO) As Integer
+            If If(input, d <> 0, d < 0 OrElse d > 1) Then Return Fail(BASSMain.BASS_ERROR_DEVICE)
+            di.name = Names(If(input, 2, d))
+            di.flags = 1 Or If(input OrElse d = 1, 2, 0) Or If(If(input, RecInited, Inited(d)), 4, 0)   ' ENABLED, DEFAULT, INIT
             Return Ok()
         End Function
 
@@ -595,7 +541,7 @@ Namespace BassStandIn
             Loop
         End Sub
 
-        ''' <summary>Renders a channel's queue ahead until it holds the frames asked for (or it has no more).</summary>
+        ' Renders a channel's queue ahead until it holds the frames asked for (or it has no more).
         Sub RenderAhead(c As Chan, frames As Integer)
             Dim tmp(Block * 2 - 1) As Short
             While c.Queue.Count < frames * 2
@@ -619,9 +565,8 @@ Namespace BassStandIn
                 If Not String.IsNullOrEmpty(path) Then Out = New WavWriter(path, Hz, 2)
             End If
             If Out Is Nothing Then Return
-            For i = 0 To tmp.Length - 1 : tmp(i) = Clip(acc(i)) : Next
-            Dim b(tmp.Length * 2 - 1) As Byte
-            Buffer.BlockCopy(tmp, 0, b, 0, b.Length) : Out.Write(b, b.Length)
+            Dim b(Block * 4 - 1) As Byte
+            Buffer.BlockCopy(acc.Select(Function(x) Clip(x)).ToArray(), 0, b, 0, b.Length) : Out.Write(b)
         End Sub
     End Module
 End Namespace
