@@ -470,20 +470,8 @@ Partial Public Class frmPlayer
     End Sub
 
     '------------------- TOOLBAR SECTION --------------------
-    Private Sub AboutToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AboutToolStripMenuItem.Click
-        lblAppTitle_Click(Nothing, Nothing)
-    End Sub
-
-    Private Sub HelpToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles HelpToolStripMenuItem.Click
-        mnuHelp1_Click(Nothing, Nothing)
-    End Sub
-
-    Private Sub SettingsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SettingsToolStripMenuItem.Click
-        btnOptions_Click(Nothing, Nothing)
-    End Sub
-
-    ' New and Open stop first and let SaveProject_Continue keep the old project; the old player is
-    ' freed only once the new project is there.
+    ' New and Open stop playback and let SaveProject_Continue deal with the old project first; its
+    ' player is freed once the next project has taken its place.
     Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles ToolStripButton1.Click
         StopPlaybackOrRecording()
         If SaveProject_Continue() Then
@@ -569,15 +557,7 @@ Partial Public Class frmPlayer
         Project.FileChanged = True
     End Sub
 
-    Private Sub ToolStripSplitButton2_ButtonClick(sender As Object, e As EventArgs) Handles ToolStripSplitButton2.ButtonClick
-        If ComboGlobalPresets.SelectedIndex < 0 Then
-            SaveAsNewPresetToolStripMenuItem_Click(Nothing, Nothing)
-        Else
-            Project.VoiceFX.SaveSettingsToFile(UTIL_GetAbsolutePath(My.Settings.GlobalPresetsPath) & "\" & ComboGlobalPresets.Text & ".xml")
-        End If
-    End Sub
-
-    Private Sub SaveAsNewPresetToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SaveAsNewPresetToolStripMenuItem.Click
+    Private Sub SaveAsNewPresetToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SaveAsNewPresetToolStripMenuItem.Click, ToolStripSplitButton2.ButtonClick
         Dim PresetName As String = Trim(InputBox("Name of the new preset:", "Save as new preset"))
         If PresetName = "" Then Exit Sub
         Project.VoiceFX.SaveSettingsToFile(UTIL_GetAbsolutePath(My.Settings.GlobalPresetsPath) & "\" & PresetName & ".xml")
@@ -671,7 +651,7 @@ Partial Public Class frmPlayer
     End Sub
 
     '------------------- MIX SECTION --------------------
-    ' CheckBox6 is "Solo music" and CheckBox7 "Solo voice". Checking one unchecks the other; the
+    ' CheckBox6 is "Solo voice" and CheckBox7 "Solo music". Checking one unchecks the other; the
     ' lock keeps that second change from acting on its own.
     Private Sub CheckBox6_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox6.CheckedChanged, CheckBox7.CheckedChanged
         If LockSoloCheckbox Or Project Is Nothing Then Exit Sub
@@ -681,9 +661,9 @@ Partial Public Class frmPlayer
         LockSoloCheckbox = False
 
         If CheckBox6.Checked Then
-            Project.SoloChannel(SoloChannelPar_ENUM.Music)
-        ElseIf CheckBox7.Checked Then
             Project.SoloChannel(SoloChannelPar_ENUM.Voice)
+        ElseIf CheckBox7.Checked Then
+            Project.SoloChannel(SoloChannelPar_ENUM.Music)
         Else
             Project.SoloChannel(SoloChannelPar_ENUM.None)
         End If

@@ -779,7 +779,7 @@ Public Class ProjectClass
                 For Each CheckItem As String In UsedFilesList
                     ' Paths are compared without regard to case, matching how Windows treats file
                     ' names.
-                    If LCase(item) = LCase(CheckItem) Then
+                    If LCase(Path.GetFullPath(item)) = LCase(Path.GetFullPath(CheckItem)) Then
                         FoundIt = True
                         Exit For
                     End If

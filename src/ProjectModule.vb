@@ -31,8 +31,8 @@ Module ProjectModule
         ' files into the project's own folder and then deletes the originals.
         Project.WorkPath = UTIL_GetAbsolutePath(My.Settings.DefaultProjectAudioPath)
 
-        'clear eq presets
-        frmPlayerOBJ.ComboEQPreset.Items.Clear()
+        'reload eq presets
+        frmPlayerOBJ.LoadPresets()
         frmPlayerOBJ.VoiceFX_UpdateControls()
         frmPlayerOBJ.MusicFX_UpdateControls()
         frmPlayerOBJ.UpdateUndoRedo()

@@ -184,7 +184,8 @@ Partial Public Class frmPlayer
     End Sub
 
     Private Sub TrackBar1_Scroll(sender As Object, e As EventArgs) Handles TrkGain.Scroll, trkEQ1.Scroll, trkEQ2.Scroll, trkEQ3.Scroll, trkEQ4.Scroll, trkEQ5.Scroll
-        If Project Is Nothing OrElse Project.MusicFile = "" Then Exit Sub
+        ' The EQ bands exist only from playback on; Play applies the sliders with ApplyCurEQ.
+        If Project Is Nothing OrElse Project.MusicFile = "" OrElse Not (IsPlaying Or IsRecording) Then Exit Sub
         With DirectCast(sender, TrackBar)
             If sender Is TrkGain Then
                 Project.Player.MusicGain_dB = .Value
@@ -331,7 +332,7 @@ Partial Public Class frmPlayer
     Private Sub btnResetPitch_Click(sender As Object, e As EventArgs)
 
     End Sub
-    Private Sub btnOptions_Click(sender As Object, e As EventArgs) Handles btnOptions.Click
+    Private Sub btnOptions_Click(sender As Object, e As EventArgs) Handles btnOptions.Click, SettingsToolStripMenuItem.Click
         If IsPlaying Or IsRecording Then
             StopPlaybackOrRecording()
         End If
@@ -341,7 +342,7 @@ Partial Public Class frmPlayer
 
     End Sub
 
-    Private Sub lblAppTitle_Click(sender As Object, e As EventArgs) Handles lblAppTitle.Click
+    Private Sub lblAppTitle_Click(sender As Object, e As EventArgs) Handles lblAppTitle.Click, AboutToolStripMenuItem.Click
         ShowAboutBox()
     End Sub
 
@@ -361,7 +362,7 @@ Partial Public Class frmPlayer
         mnuHelp.Show(Me, PointToClient(Cursor.Position))
     End Sub
 
-    Private Sub mnuHelp1_Click(sender As Object, e As EventArgs) Handles mnuHelp1.Click
+    Private Sub mnuHelp1_Click(sender As Object, e As EventArgs) Handles mnuHelp1.Click, HelpToolStripMenuItem.Click
         Try
             System.Diagnostics.Process.Start(UTIL_GetAbsolutePath(My.Settings.HelpFile))
         Catch ex As Exception
@@ -634,7 +635,7 @@ Partial Public Class frmPlayer
     ''' Voice EQ presets are "- None" and the files in the voice preset folder; music EQ presets
     ''' are the names EQCollection reads from the music preset folder.
     ''' </summary>
-    Private Sub LoadPresets()
+    Friend Sub LoadPresets()
         ComboEQPreset.Items.Clear()
         ComboEQPreset.Items.Add(New FXEQClass().EmptyPresetName)
         Try

@@ -417,7 +417,7 @@ Partial Public Class frmPlayer
         Me.ToolStripSplitButton2.Name = "ToolStripSplitButton2"
         Me.ToolStripSplitButton2.Size = New System.Drawing.Size(84, 22)
         Me.ToolStripSplitButton2.Text = "Save preset"
-        Me.ToolStripSplitButton2.ToolTipText = "Save the settings to the selected preset (arrow: save as new)"
+        Me.ToolStripSplitButton2.ToolTipText = "Save the voice effects as a new preset"
         '
         'SaveAsNewPresetToolStripMenuItem
         '
@@ -1403,7 +1403,7 @@ Partial Public Class frmPlayer
         Me.CheckBox6.Name = "CheckBox6"
         Me.CheckBox6.Size = New System.Drawing.Size(90, 17)
         Me.CheckBox6.TabIndex = 6
-        Me.CheckBox6.Text = "Solo music"
+        Me.CheckBox6.Text = "Solo voice"
         Me.CheckBox6.UseVisualStyleBackColor = True
         '
         'CheckBox7
@@ -1413,7 +1413,7 @@ Partial Public Class frmPlayer
         Me.CheckBox7.Name = "CheckBox7"
         Me.CheckBox7.Size = New System.Drawing.Size(90, 17)
         Me.CheckBox7.TabIndex = 7
-        Me.CheckBox7.Text = "Solo voice"
+        Me.CheckBox7.Text = "Solo music"
         Me.CheckBox7.UseVisualStyleBackColor = True
         '
         'Label10

@@ -41,7 +41,6 @@ Partial Class waveformViewer
         Me.mnuResetMarks.Name = "mnuResetMarks"
         Me.mnuResetMarks.Size = New System.Drawing.Size(144, 22)
         Me.mnuResetMarks.Text = "Reset marks"
-        Me.mnuResetMarks.Visible = False
         '
         'ToolStripMenuItem1
         '

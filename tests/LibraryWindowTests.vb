@@ -5,6 +5,10 @@ Imports System.IO
 ''' </summary>
 Public Class LibraryWindowTests
 
+    Public Sub New()
+        UseTempSettings()
+    End Sub
+
     Private Sub MakeTaggedWav(ByVal FilePath As String, ByVal Artist As String, ByVal Title As String)
         MakeWav(FilePath, 1, 440)
         Using Tagged As TagLib.File = TagLib.File.Create(FilePath)

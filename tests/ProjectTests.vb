@@ -6,6 +6,10 @@ Imports System.IO
 ''' </summary>
 Public Class ProjectTests
 
+    Public Sub New()
+        UseTempSettings()
+    End Sub
+
     Private Function NewSongProject(ByVal Seconds As Double) As String
         EnsureStarted()
         CreateNewProject()
@@ -80,6 +84,7 @@ Public Class ProjectTests
         Assert.Equal(Music, Project.MusicFile)
         Dim Loaded As VoiceFileClass = Project.VoiceFileList.GetFileCollection(1)
         Assert.Equal(Moved.Replace("/", "\"), Loaded.Filename.Replace("/", "\"))
+        Assert.True(File.Exists(Moved))
         Assert.Equal(0.5, Loaded.StartTime)
         Assert.Equal(1.25, Project.Marks(3))
         Assert.Equal(70, Project.MusicLevel)

@@ -2,6 +2,10 @@ Imports System.IO
 
 Public Class StartTests
 
+    Public Sub New()
+        UseTempSettings()
+    End Sub
+
     <Fact>
     Public Sub StartCreatesFoldersLoadsSettingsAndPlaysTheFileGiven()
         EnsureStarted()

@@ -44,6 +44,30 @@ Module TestApp
 
     Public Sub EnsureStarted()
         If Player IsNot Nothing Then Exit Sub
+        UseTempSettings()
+        Dim CommandLine = GetType(ApplicationServices.ConsoleApplicationBase).GetProperty("InternalCommandLine", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        CommandLine.SetValue(My.Application, New ObjectModel.ReadOnlyCollection(Of String)({StartWav}))
+
+        ' The main form is the default instance, as My.Application makes it.
+        Player = My.MyProject.Forms.frmPlayer
+        Player.Show()
+        StartMusicFile = Project.MusicFile
+        StartMusicLength = Project.MusicLength
+        StartMark1 = Project.Marks(1)
+        StartEQBand1 = Player.trkEQ1.Value
+        StartPlaying = Player.IsPlaying
+        Pump(500)
+        StartPlayTime = Project.Player.GetCurTime
+        Invoke(Player, "StopPlaybackOrRecording")
+    End Sub
+
+    ''' <summary>
+    ''' Points every setting path into a new temporary folder. The program's modules read the
+    ''' settings once, when a method that uses them is first compiled, so each test class that
+    ''' reaches them calls this from its constructor.
+    ''' </summary>
+    Public Sub UseTempSettings()
+        If Root IsNot Nothing Then Exit Sub
         Root = NewTempDir()
         With My.Settings
             .DefaultProjectPath = Root & "\SongPresets"
@@ -63,21 +87,6 @@ Module TestApp
         StartWav = Root & "\Music\start.wav"
         MakeWav(StartWav, 3, 440)
         IO.File.WriteAllText(Root & "\settings.xml", "<Settings><LibraryScanFolders>|" & Root & "\Music</LibraryScanFolders><Player.EQBand1Gain>5</Player.EQBand1Gain></Settings>")
-        Dim CommandLine = GetType(ApplicationServices.ConsoleApplicationBase).GetProperty("InternalCommandLine", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        CommandLine.SetValue(My.Application, New ObjectModel.ReadOnlyCollection(Of String)({StartWav}))
-
-        ' The main form is the default instance, as My.Application makes it.
-        Player = My.MyProject.Forms.frmPlayer
-        Player.Show()
-
-        StartMusicFile = Project.MusicFile
-        StartMusicLength = Project.MusicLength
-        StartMark1 = Project.Marks(1)
-        StartEQBand1 = Player.trkEQ1.Value
-        StartPlaying = Player.IsPlaying
-        Pump(500)
-        StartPlayTime = Project.Player.GetCurTime
-        Invoke(Player, "StopPlaybackOrRecording")
     End Sub
 
     ''' <summary>
@@ -86,7 +95,6 @@ Module TestApp
     Public Function Invoke(ByVal Target As Object, ByVal MethodName As String, ParamArray Args() As Object) As Object
         Return Target.GetType.GetMethod(MethodName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).Invoke(Target, Args)
     End Function
-
 
     ''' <summary>
     ''' Lets the window handle its messages for the given time.
