@@ -626,17 +626,9 @@ Partial Public Class frmPlayer
         Project.FileChanged = True
     End Sub
 
+    ' The chosen preset goes on the sliders as a preset picked from the EQ button's menu does.
     Private Sub ComboMusicEQ_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboMusicEQ.SelectedIndexChanged
-        Dim pq = EQCollection.GetPreset(ComboMusicEQ.Text)
-
-        If pq IsNot Nothing Then
-            trkEQ1.Value = pq.Band1Gain
-            trkEQ2.Value = pq.Band2Gain
-            trkEQ3.Value = pq.Band3Gain
-            trkEQ4.Value = pq.Band4Gain
-            trkEQ5.Value = pq.Band5Gain
-            TrkGain.Value = pq.Gain
-        End If
+        mnuPresetItem_Click(New ToolStripMenuItem(ComboMusicEQ.Text), Nothing)
     End Sub
 
     Private Sub RadioButton1_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton1.CheckedChanged, RadioButton2.CheckedChanged, RadioButton3.CheckedChanged, RadioButton4.CheckedChanged, RadioButton5.CheckedChanged, RadioButton6.CheckedChanged, RadioButton7.CheckedChanged

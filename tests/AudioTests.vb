@@ -158,7 +158,7 @@ Public Class AudioTests
         Dim Player As New PUSHPlayerClass(Song, New VoiceFilesListClass) With {.MusicFX = New FXCollectionClass, .VoiceFX = New FXCollectionClass}
         Dim OutMix As Integer = GetType(PUSHPlayerClass).GetField("OutMixMusic", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Player)
         Dim Levels = Function() As Integer()
-                         Pump(400)
+                         Wait(400)
                          Dim Left, Right As Integer
                          gfDLLHeader_managed.GetRMSLevel(OutMix, Left, Right)
                          Return {Left, Right}

@@ -142,25 +142,25 @@ Public Class FormHandlerTests
     Public Sub VoiceRemovalAndSoloChangeThePlayingMusicAtOnce()
         NewSong(6)
         Invoke(Player, "BtnPlay_Click", New Object() {Nothing})
-        Pump(600)
+        Wait(600)
         Assert.InRange(Player.VuMeterMusic.Value, 5000, 32767)
 
         ' The song is the same on both sides, so full voice removal cancels it.
         ScrollTo(Player.HScrVoiceRemoval, 100)
         Assert.Equal(100.0F, Project.MusicFX.VoiceReduction.sFactor)
-        Pump(700)
+        Wait(700)
         Assert.InRange(Player.VuMeterMusic.Value, 0, 100)
         ScrollTo(Player.HScrVoiceRemoval, 0)
 
         ' CheckBox6 is "Solo voice", CheckBox7 "Solo music"; one unchecks the other.
         Player.CheckBox6.Checked = True
         Assert.Equal({0, 100}, {Project.Player.LevelMusic, Project.Player.LevelVoice})
-        Pump(700)
+        Wait(700)
         Assert.InRange(Player.VuMeterMusic.Value, 0, 100)
         Player.CheckBox7.Checked = True
         Assert.False(Player.CheckBox6.Checked)
         Assert.Equal({100, 0}, {Project.Player.LevelMusic, Project.Player.LevelVoice})
-        Pump(700)
+        Wait(700)
         Assert.InRange(Player.VuMeterMusic.Value, 5000, 32767)
         Player.CheckBox7.Checked = False
         Assert.Equal({100, 100}, {Project.Player.LevelMusic, Project.Player.LevelVoice})

@@ -54,7 +54,7 @@ Public Class LibraryWindowTests
         Try
             frmAudioLibraryOBJ.TextBox1.Text = "beat 1969"
             For i As Integer = 1 To 100
-                Pump(20)
+                Wait(20)
                 If Not frmAudioLibraryOBJ.FilterFilesTimer.Enabled Then Exit For
             Next
             Dim Shown = frmAudioLibraryOBJ.ListView1.Items.Cast(Of ListViewItem).Select(Function(x) x.Tag).ToList
@@ -63,7 +63,7 @@ Public Class LibraryWindowTests
             AudioLibrary.AudioFilesList.Remove(Beatles.FilePath)
             AudioLibrary.AudioFilesList.Remove(Others.FilePath)
             frmAudioLibraryOBJ.TextBox1.Text = ""
-            Pump(300)
+            Wait(300)
         End Try
     End Sub
 

@@ -24,7 +24,7 @@ Public Class ProjectTests
         MakeWav(Input, 5, 1000, 12000, 0)
         Environment.SetEnvironmentVariable("BASS_STUB_INPUT_WAV", Input)
         Assert.True(Project.RecordStart(StartTime))
-        Pump(Milliseconds)
+        Wait(Milliseconds)
         Project.RecordStop()
         Environment.SetEnvironmentVariable("BASS_STUB_INPUT_WAV", Nothing)
         Dim Takes As Collection = Project.VoiceFileList.GetFileCollection

@@ -56,7 +56,7 @@ Module TestApp
         StartMark1 = Project.Marks(1)
         StartEQBand1 = Player.trkEQ1.Value
         StartPlaying = Player.IsPlaying
-        Pump(500)
+        Wait(500)
         StartPlayTime = Project.Player.GetCurTime
         Invoke(Player, "StopPlaybackOrRecording")
     End Sub
@@ -95,17 +95,6 @@ Module TestApp
     Public Function Invoke(ByVal Target As Object, ByVal MethodName As String, ParamArray Args() As Object) As Object
         Return Target.GetType.GetMethod(MethodName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).Invoke(Target, Args)
     End Function
-
-    ''' <summary>
-    ''' Lets the window handle its messages for the given time.
-    ''' </summary>
-    Public Sub Pump(ByVal Milliseconds As Integer)
-        Dim Until As Date = Now.AddMilliseconds(Milliseconds)
-        Do While Now < Until
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Loop
-    End Sub
 End Module
 
 ''' <summary>
