@@ -91,7 +91,6 @@ Partial Class frmConfig
         Me.PictureBox1.Size = New System.Drawing.Size(105, 19)
         Me.PictureBox1.TabIndex = 4
         Me.PictureBox1.TabStop = False
-        Me.PictureBox1.Visible = False
         '
         'BtnTestOutput
         '
@@ -110,7 +109,6 @@ Partial Class frmConfig
         Me.BtnTestInput.TabIndex = 2
         Me.BtnTestInput.Text = "Test"
         Me.BtnTestInput.UseVisualStyleBackColor = True
-        Me.BtnTestInput.Visible = False
         '
         'Label3
         '
@@ -129,14 +127,13 @@ Partial Class frmConfig
         Me.Label2.Size = New System.Drawing.Size(71, 13)
         Me.Label2.TabIndex = 1
         Me.Label2.Text = "Input Device:"
-        Me.Label2.Visible = False
         '
         'ListBox3
         '
         Me.ListBox3.FormattingEnabled = True
         Me.ListBox3.Location = New System.Drawing.Point(8, 30)
         Me.ListBox3.Name = "ListBox3"
-        Me.ListBox3.Size = New System.Drawing.Size(265, 121)
+        Me.ListBox3.Size = New System.Drawing.Size(190, 121)
         Me.ListBox3.TabIndex = 0
         '
         'ListBox2
@@ -146,7 +143,6 @@ Partial Class frmConfig
         Me.ListBox2.Name = "ListBox2"
         Me.ListBox2.Size = New System.Drawing.Size(164, 121)
         Me.ListBox2.TabIndex = 0
-        Me.ListBox2.Visible = False
         '
         'TabPage2
         '
