@@ -148,6 +148,21 @@ Public Class AudioTests
     End Sub
 
     <Fact>
+    Public Sub VoiceEQPresetFileGivesItsBandsScaledByTheLevel()
+        ' -6 dB at the default level 6 is -12 dB at level 12, as the band above; a missing file gives no bands.
+        Dim PresetDir As String = UTIL_GetAbsolutePath(My.Settings.FXEqPresetsPathVoice)
+        Directory.CreateDirectory(PresetDir)
+        File.WriteAllText(PresetDir & "\cut.xml", "<Bands><Band width=""12"" centerfreq=""1000"" gain=""-6"" index=""0"" /></Bands>")
+        Dim EQ As New FXEQClass With {.sPresetName = "cut.xml", .sLevel = 12}
+        Dim Mixer As Integer = MixerWith(Sine(1, 1000, 10000, 10000))
+        EQ.StreamApplyFX(Mixer)
+        Assert.InRange(Peak(Pull(Mixer, 0.5), 0.2, 0.5), 2000, 3000)
+        EQ.sPresetName = "missing.xml"
+        EQ.UpdateFXSettings()
+        Assert.InRange(Peak(Pull(Mixer, 0.5), 0, 0.5), 9900, 10000)
+    End Sub
+
+    <Fact>
     Public Sub StemLevelAndBalanceChangeWhatThePlayerPlays()
         EnsureStarted()
         Assert.NotNull(mlModel_stems)
