@@ -117,6 +117,8 @@ Partial Friend Class VUMeter_UserCtrl
 
             m_BarWidth = Value
             RaiseEvent BarWidthChange()
+            ' The block count and colour steps depend on the bar width, so they are recomputed.
+            VUMeter_UserCtrl_Resize(Me, New EventArgs())
             UpdatevDC()
 
         End Set
@@ -157,6 +159,7 @@ Partial Friend Class VUMeter_UserCtrl
             ' ReDraw uses the start colour and per-bar steps cached by the Resize handler, so a
             ' colour change must recompute them there.
             VUMeter_UserCtrl_Resize(Me, New EventArgs())
+            UpdatevDC()
         End Set
     End Property
 
@@ -170,7 +173,7 @@ Partial Friend Class VUMeter_UserCtrl
             ' The end colour is only used through the cached steps, so they are recomputed here
             ' too.
             VUMeter_UserCtrl_Resize(Me, New EventArgs())
-
+            UpdatevDC()
         End Set
     End Property
 
@@ -321,6 +324,7 @@ Partial Friend Class VUMeter_UserCtrl
             x2 = x + m_BarShapeWidth
             ' Bars run from y = 2 to bottomY, leaving a 2 pixel margin above and below.
             e.FillRectangle(myBrush, x, 2, x2 - x, bottomY - 2)
+            myBrush.Dispose()
         Next
 
         'to draw Empty Bars
@@ -333,12 +337,15 @@ Partial Friend Class VUMeter_UserCtrl
                 x2 = x + m_BarShapeWidth
                 e.FillRectangle(emptyBrush, x, 2, x2 - x, bottomY - 2)
             Next
+            emptyBrush.Dispose()
         End If
 
         If m_BorderVisible Then
             ' A 1 pixel pen draws one pixel past the given size, so Width - 1 and Height - 1 keep
             ' the right and bottom edges inside the control.
-            e.DrawRectangle(New System.Drawing.Pen(m_BorderColor), 0, 0, Me.Width - 1, Me.Height - 1)
+            Using BorderPen As New System.Drawing.Pen(m_BorderColor)
+                e.DrawRectangle(BorderPen, 0, 0, Me.Width - 1, Me.Height - 1)
+            End Using
 
         End If
     End Sub

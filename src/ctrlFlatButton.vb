@@ -112,6 +112,7 @@ Public Class ctrlFlatButton
         Set(ByVal value As Color)
             pvBackColor1 = value
             ' Clearing the cached brush makes Paint rebuild it with the new colors.
+            If backBrush IsNot Nothing Then backBrush.Dispose()
             backBrush = Nothing
             Invalidate()
         End Set
@@ -122,6 +123,7 @@ Public Class ctrlFlatButton
         End Get
         Set(ByVal value As Color)
             pvBackColor2 = value
+            If backBrush IsNot Nothing Then backBrush.Dispose()
             backBrush = Nothing
             Invalidate()
         End Set
@@ -154,9 +156,9 @@ Public Class ctrlFlatButton
     Private Sub ctrlFlatButton_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
         MouseDownActive = False
         Invalidate()
-        ' Releasing outside the control cancels the click, so dragging off the button does not
-        ' raise Clicked.
-        If (ClientRectangle.Contains(e.X, e.Y)) Then
+        ' Only a left release inside the control clicks, so dragging off the button or another
+        ' mouse button does not raise Clicked.
+        If (e.Button = Windows.Forms.MouseButtons.Left) AndAlso (ClientRectangle.Contains(e.X, e.Y)) Then
             RaiseEvent Clicked(Me)
         End If
     End Sub
@@ -183,6 +185,7 @@ Public Class ctrlFlatButton
             'Border shadow path for the control (same as the border path but move down and right 1 pixel)
             borderShadowPath = borderPath.Clone()
             borderShadowPath.Transform(shadowTransform)
+            shadowTransform.Dispose()
         End If
 
         With e.Graphics
@@ -261,6 +264,8 @@ Public Class ctrlFlatButton
     Private Sub ctrlFlatButton_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         ' The path and brush depend on the size, so they are dropped here and rebuilt in Paint.
         ' HighlightRect matches the ellipse bounds.
+        If borderPath IsNot Nothing Then borderPath.Dispose() : borderShadowPath.Dispose()
+        If backBrush IsNot Nothing Then backBrush.Dispose()
         borderPath = Nothing
         backBrush = Nothing
         HighlightRect = ClientRectangle

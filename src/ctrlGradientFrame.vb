@@ -78,6 +78,7 @@ Public Class ctrlGradientFrame
         End Get
         Set(ByVal value As Color)
             pvBackColor1 = value
+            If wBrush IsNot Nothing Then wBrush.Dispose()
             wBrush = Nothing
             Me.Invalidate()
         End Set
@@ -88,6 +89,7 @@ Public Class ctrlGradientFrame
         End Get
         Set(ByVal value As Color)
             pvBackColor2 = value
+            If wBrush IsNot Nothing Then wBrush.Dispose()
             wBrush = Nothing
             Me.Invalidate()
         End Set
@@ -117,7 +119,7 @@ Public Class ctrlGradientFrame
         Dim wRect As New Rectangle(0, 0, ClientRectangle.Width, ClientRectangle.Height - HeaderSize)
         If wBrush Is Nothing Then
             ' A vertical gradient from BackColor1 at the top to BackColor2 at the bottom. It is
-            ' cached until a color setter clears it.
+            ' cached until a color setter or a resize clears it.
             wBrush = New LinearGradientBrush(New Point(0, HeaderSize), New Point(0, ClientRectangle.Height), pvBackColor1, pvBackColor2)
         End If
         e.Graphics.FillRectangle(wBrush, wRect)
@@ -126,13 +128,24 @@ Public Class ctrlGradientFrame
 
             ' Width and height are reduced by 1 because a 1-pixel outline covers one pixel past
             ' its rectangle, and the right and bottom edges would otherwise be clipped.
-            e.Graphics.DrawRectangle(New Pen(pvBorderColor), 0, HeaderSize, ClientRectangle.Width - 1, ClientRectangle.Height - (HeaderSize + 1))
+            Using BorderPen As New Pen(pvBorderColor)
+                e.Graphics.DrawRectangle(BorderPen, 0, HeaderSize, ClientRectangle.Width - 1, ClientRectangle.Height - (HeaderSize + 1))
+            End Using
 
         End If
         If ShowText Then
             ' The caption is drawn in ForeColor with TextFont at 2,2, over the gradient.
-            e.Graphics.DrawString(pvText, wFont, New SolidBrush(ForeColor), 2, 2)
+            Using TextBrush As New SolidBrush(ForeColor)
+                e.Graphics.DrawString(pvText, wFont, TextBrush, 2, 2)
+            End Using
         End If
+    End Sub
+
+    Private Sub ctrlGradientFrame_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+        ' The gradient spans the client height, so it is rebuilt and the whole frame repainted.
+        If wBrush IsNot Nothing Then wBrush.Dispose()
+        wBrush = Nothing
+        Invalidate()
     End Sub
 
     Private Sub ctrlGradientFrame_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -251,6 +251,7 @@ Public Class waveformViewer
         ' height of 117, the middle is 16 + 50.5, which rounds to 66.
         Dim Middle As Integer = Me.ClientRectangle.Height - SnapshotStartY
         Middle = Middle / 2 + SnapshotStartY
+        If gradient1 IsNot Nothing Then gradient1.Dispose() : gradient2.Dispose()
         gradient1 = New LinearGradientBrush(New Point(0, SnapshotStartY), New Point(0, Middle), gradientColor1, gradientColor2)
         gradient2 = New LinearGradientBrush(New Point(0, Middle), New Point(0, Me.ClientRectangle.Height), gradientColor2, gradientColor1)
     End Sub
@@ -271,7 +272,9 @@ Public Class waveformViewer
             utilClearMarkRectangles()
 
             With Me.ClientRectangle 'Outer border
-                e.Graphics.FillRectangle(New SolidBrush(BackPen.Color), 0, 0, .Width - 1, .Height - 1)
+                Using BackBrush As New SolidBrush(BackPen.Color)
+                    e.Graphics.FillRectangle(BackBrush, 0, 0, .Width - 1, .Height - 1)
+                End Using
             End With
 
             If Me.DesignMode Then 'Design border
