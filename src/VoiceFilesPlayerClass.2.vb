@@ -39,10 +39,10 @@ Public Class VoiceFilesPlayerClass
     Public Sub Seek(TimePos As Double)
         If Not IsPlaying Then
             NextVoiceFileI = -1
+            Stack.Clear()
             If VoiceFilesCOUNT > 0 Then
                 If TimePos <= 0 Then
                     NextVoiceFileI = 0
-                    Stack.Clear()
                 Else
                     Dim i As Integer
                     For i = 0 To SortedVFList.Length - 1
@@ -78,7 +78,14 @@ Public Class VoiceFilesPlayerClass
                 Stack.Remove(Str(StackOBJ.StreamHandle))
             Next
             Stack.Clear()
+            ' Files not yet started or passed over by Seek are not on the stack.
+            If VoiceFilesCOUNT > 0 Then
+                For Each Holder As VoiceFileHolderStruct In SortedVFList
+                    BASS_StreamFree(Holder.StreamHandle)
+                Next
+            End If
         End SyncLock
+        If PlayerThread IsNot Nothing AndAlso PlayerThread.IsAlive Then PlayerThread.Join()
         IsPlaying = False
     End Sub
 

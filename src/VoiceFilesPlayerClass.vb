@@ -244,6 +244,7 @@ Public Class VoiceFileClass
 
             available = StreamLength - pos
         Loop
+        Marshal.FreeHGlobal(dataBlock)
 
 
         If frameCounter > 0 Then
@@ -344,9 +345,13 @@ Public Class VoiceFilePUSHPlayer
         Dim newstream As VoiceFileStream_Class
 
         BufferSize = wBufferSize
+        ' The blocks from New hold the default size, so they are sized again for this buffer.
+        EmptyDataBlock = Marshal.ReAllocHGlobal(EmptyDataBlock, New IntPtr(BufferSize + 12))
+        BufferDataBlock = Marshal.ReAllocHGlobal(BufferDataBlock, New IntPtr(BufferSize + 12))
+        Marshal.Copy(New Int32(CInt(BufferSize / 4)) {}, 0, EmptyDataBlock, CInt(BufferSize / 4))
 
         VFColl = VoiceFileListObj.GetFileCollection
-        FileList.Clear()
+        [Stop]()
 
         For Each VFOBJ In VFColl
             newstream = New VoiceFileStream_Class

@@ -85,6 +85,29 @@ Public Class AudioTests
         Dim Used As New VoiceFilePUSHPlayer
         Used.Init(Takes)
         Assert.Equal({0, 1, 2}, Used.GetUsedFilesList.Cast(Of Integer).OrderBy(Function(id) id))
+
+        ' A buffer above the default 100000 bytes still pushes silence in a gap.
+        Dim Apart As New VoiceFilesListClass
+        Apart.AddRecording(Path.Combine(Dir, "c.wav"), 0)
+        Apart.AddRecording(Path.Combine(Dir, "d.wav"), 2)
+        Dim Big As New VoiceFilePUSHPlayer
+        Big.Init(Apart, 441000)
+        Big.Seek(0)
+        Big.Push()
+        Assert.Equal(0, Peak(Pull(Big.OutStream, 2.3), 0.55, 1.95))
+    End Sub
+
+    <Fact>
+    Public Sub VoiceFilesPlayerSeeksAgainWhileATakeRuns()
+        Dim Dir As String = NewTempDir()
+        MakeWav(Path.Combine(Dir, "song.wav"), 4, 220)
+        MakeWav(Path.Combine(Dir, "take.wav"), 3, 440)
+        Dim Takes As New VoiceFilesListClass
+        Takes.AddRecording(Path.Combine(Dir, "take.wav"), 0)
+        Dim Player As New PlayerClass(Path.Combine(Dir, "song.wav"), Takes) With {.MusicFX = New FXCollectionClass, .VoiceFX = New FXCollectionClass}
+        Player.InitPlayback()
+        Player.Seek(1)
+        Player.Seek(2)
     End Sub
 
     <Fact>
