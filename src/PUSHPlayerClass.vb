@@ -20,6 +20,7 @@ Public Class PUSHPlayerClass
     Private _mlStream As TensorFlowModelStream ' Needed to set bypass mode
     Private _stemSeparationStream As StemSeparationStream_v1
     Public Function GetBassHandle() As Integer
+        If (_stemSeparationStream Is Nothing) Then Return 0
         Return _stemSeparationStream.streamHandle
     End Function
     Private BufferSize As Integer = 88200
@@ -33,6 +34,7 @@ Public Class PUSHPlayerClass
     'Music file player
     Private wMusicFilePlayer As MusicFilePlayerClass
     Private musicHandle As Integer
+    Private MusicLevelDSPHandle As Integer
     Private MusicEndByte As Integer
 
     'BASSMIX handles
@@ -242,14 +244,17 @@ Public Class PUSHPlayerClass
                 musicHandle = _stemSeparationStream.streamHandle
             End If
 
-            'Decode
-            musicHandle = BASS_FX.BASS_FX_TempoCreate(musicHandle, &H200000)
+            'Decode, free the source with the tempo stream
+            musicHandle = BASS_FX.BASS_FX_TempoCreate(musicHandle, &H210000)
 
             'Add the music stream to the mixer
             BASSmix.BASS_Mixer_StreamAddChannel(BassMixMusic, musicHandle, 0)
 
-            'Add the level calculation DSP
-            BASSMain.BASS_ChannelSetDSP(BassMixMusic, gfDLLHeader_managed.GetLevelDSP_memaddress, IntPtr.Zero, 10000)
+            'Add the level calculation DSP, in place of the previous file's
+            If (MusicLevelDSPHandle <> 0) Then
+                BASSMain.BASS_ChannelRemoveDSP(BassMixMusic, MusicLevelDSPHandle)
+            End If
+            MusicLevelDSPHandle = BASSMain.BASS_ChannelSetDSP(BassMixMusic, gfDLLHeader_managed.GetLevelDSP_memaddress, IntPtr.Zero, 10000)
 
 
         End Set
@@ -259,6 +264,8 @@ Public Class PUSHPlayerClass
     ''' initialisation fails. The caller then decodes the file directly.
     ''' </summary>
     Private Function _createMLStream(filepath As String) As StemSeparationStream_v1
+        _downMixStream = Nothing
+        _mlStream = Nothing
         If (mlModel_stems Is Nothing) Or Not IO.File.Exists(filepath) Then
             Return Nothing
         End If

@@ -62,8 +62,9 @@ Public Class PlayerClass
             Return wMusicFilePlayer
         End Get
         Set(value As MusicFilePlayerClass)
-            ' Attaches the new player's stream to the music submixer and gives it its own level
-            ' DSP.
+            ' Frees the previous player's stream, which also takes it off the music submixer, then
+            ' attaches the new player's stream and gives it its own level DSP.
+            BASS_StreamFree(wMusicFilePlayer.BassMixHandle)
             wMusicFilePlayer = value
             ' StreamPut durch Mixer
             BASS_Mixer_StreamAddChannel(wMusicHandle, wMusicFilePlayer.BassMixHandle, 0)

@@ -3,8 +3,8 @@ Public Class PlayerClockClass
     Private wTempo As Single = 1
 
     Public Property Tempo As Single
-        ' Tempo ist prozentual    -100 .. 0 .. 100
-        '                           0.5     1   2
+        ' Tempo ist prozentual    -50 .. 0 .. 100
+        '                         0.5    1     2
         Get
             Return (wTempo - 1) * 100
         End Get

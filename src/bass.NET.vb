@@ -45,7 +45,7 @@ Public Class FXBaseClass
     End Sub
 
     Public Sub StreamRemoveFX()
-        BASSMain.BASS_ChannelRemoveFX(FXHandle, lStreamHandle)
+        BASSMain.BASS_ChannelRemoveFX(lStreamHandle, FXHandle)
     End Sub
 
     Public Sub LoadSettings()
@@ -135,12 +135,12 @@ Public Class FXCollectionClass
     End Sub
 
     ''' <summary>
-    ''' Returns False only when opening or scanning the file throws. A file with no Settings
-    ''' element reaches EOF and loads nothing, but still returns True.
+    ''' Returns False only when opening or reading the file throws. A file with no Settings
+    ''' element reaches EOF and loads nothing, but still returns True. The file is closed either way.
     ''' </summary>
     Public Function LoadSettingsFromFile(ByVal Filename As String) As Boolean
 
-        Dim xmlReader As Xml.XmlTextReader
+        Dim xmlReader As Xml.XmlTextReader = Nothing
         Try
             xmlReader = New Xml.XmlTextReader(Filename)
             ' With no resolver, DTDs and external entities in the file are not fetched.
@@ -154,12 +154,14 @@ Public Class FXCollectionClass
                 xmlReader.Read()
             End While
 
+            Me.LoadSettings(xmlReader, "Settings", False)
         Catch ex As Exception
             MsgBox(ex.Message)
             Return False
+        Finally
+            If xmlReader IsNot Nothing Then xmlReader.Close()
         End Try
 
-        Me.LoadSettings(xmlReader, "Settings", False)
         Return True
     End Function
 
@@ -391,6 +393,7 @@ Public Class FXEQClass
             End While
         Catch ex As Exception
             ' If scanning fails, the list stays empty and no bands are applied.
+            xmlObj.Close()
             Exit Sub
         End Try
 
@@ -412,6 +415,7 @@ Public Class FXEQClass
                 ParamEQs.Add(aParamEQ)
             End If
         End While
+        xmlObj.Close()
 
     End Sub
 

@@ -86,17 +86,17 @@ Module gfDLLHeader_managed
         Marshal.Copy(buffer, sample, 0, length \ 2)
         Dim lVoltageSumLeft As Long = 0
         Dim lVoltageSumRight As Long = 0
-        ' 1764 bytes is 441 stereo frames of 16-bit samples. As written, 28224 bytes gives 28224 \
-        ' 4 \ 1764 = 4 blocks.
-        Dim NumberOfBlocks As Integer = length \ 4 \ 1764 '10ms blocks
+        ' 1764 bytes is 441 stereo frames of 16-bit samples, so 28224 bytes give 28224 \ 1764 = 16
+        ' blocks.
+        Dim NumberOfBlocks As Integer = length \ 1764 '10ms blocks
         Dim lBlockSamples As Integer = 441 '10ms block samples
         For i = 0 To NumberOfBlocks - 1
             ' Peaks start at 0, so only positive sample values count toward the level.
             Dim lMaxLeft As Integer = 0
             Dim lMaxRight As Integer = 0
             For k As Integer = 0 To lBlockSamples - 1
-                If sample(k * 2) > lMaxLeft Then lMaxLeft = sample(k * 2)
-                If sample(k * 2 + 1) > lMaxRight Then lMaxRight = sample(k * 2 + 1)
+                If sample((i * lBlockSamples + k) * 2) > lMaxLeft Then lMaxLeft = sample((i * lBlockSamples + k) * 2)
+                If sample((i * lBlockSamples + k) * 2 + 1) > lMaxRight Then lMaxRight = sample((i * lBlockSamples + k) * 2 + 1)
             Next k
             ' A squared peak of at most 32767 fits in Integer, and the running sums are Long.
             lVoltageSumLeft += (lMaxLeft * lMaxLeft)

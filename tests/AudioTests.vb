@@ -147,6 +147,15 @@ Public Class AudioTests
         gfDLLHeader_managed.GetRMSLevel(Metered, Left, Right)
         Assert.InRange(Left, 7900, 8000)
         Assert.InRange(Right, 1950, 2000)
+
+        ' Every 10 ms block of the buffer counts: 10 ms of silence, then 10 ms of tone.
+        Dim Later As Short() = Sine(0.02, 1000, 8000, 8000)
+        Array.Clear(Later, 0, 882)
+        Metered = MixerWith(Later)
+        BASSMain.BASS_ChannelSetDSP(Metered, gfDLLHeader_managed.GetLevelDSP_memaddress, IntPtr.Zero, 0)
+        Pull(Metered, 0.02)
+        gfDLLHeader_managed.GetRMSLevel(Metered, Left, Right)
+        Assert.InRange(Left, 5550, 5660)
     End Sub
 
     <Fact>

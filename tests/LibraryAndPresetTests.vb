@@ -99,5 +99,7 @@ Public Class LibraryAndPresetTests
                      {Loaded.Reverb.sfReverbTime, Loaded.Reverb.sfReverbMix, Loaded.Delay.sfLeftDelay, Loaded.Delay.sfWetDryMix,
                       Loaded.EQ.sLevel, Loaded.BassReduction.sfGain, Loaded.VoiceReduction.sFactor, Loaded.BassReduction.sfCenter, Loaded.BassReduction.sfBandwidth})
         Assert.Equal("Warm.xml", Loaded.EQ.sPresetName)
+        ' The loaded file can be saved over at once.
+        Assert.True(Loaded.SaveSettingsToFile(wFile))
     End Sub
 End Class
