@@ -121,7 +121,7 @@ Partial Class ctrlPlaylist
         '
         'SaveFileDialog1
         '
-        Me.SaveFileDialog1.DefaultExt = "*.m3u"
+        Me.SaveFileDialog1.DefaultExt = "m3u"
         Me.SaveFileDialog1.Filter = "Playlist|*.m3u"
         Me.SaveFileDialog1.Title = "Save playlist"
         '

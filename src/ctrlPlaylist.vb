@@ -211,7 +211,9 @@ Public Class ctrlPlaylist
         Set(value As Color)
             ' Rebuilt over the current brush rectangle. Paint rebuilds it again when the size
             ' changes, keeping both colors.
+            Dim OldBrush As Drawing2D.LinearGradientBrush = BackBrush
             BackBrush = New Drawing2D.LinearGradientBrush(BackBrush.Rectangle, value, BackBrush.LinearColors(1), Drawing2D.LinearGradientMode.ForwardDiagonal)
+            OldBrush.Dispose()
             Invalidate()
         End Set
     End Property
@@ -221,7 +223,9 @@ Public Class ctrlPlaylist
             Return BackBrush.LinearColors(1)
         End Get
         Set(value As Color)
+            Dim OldBrush As Drawing2D.LinearGradientBrush = BackBrush
             BackBrush = New Drawing2D.LinearGradientBrush(BackBrush.Rectangle, BackBrush.LinearColors(0), value, Drawing2D.LinearGradientMode.ForwardDiagonal)
+            OldBrush.Dispose()
             Invalidate()
         End Set
     End Property
@@ -495,7 +499,7 @@ Public Class ctrlPlaylist
     Private Sub ctrlPlaylist_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles Me.MouseDoubleClick
         ' Fires only for the row recorded by the preceding MouseDown, so a double-click on the
         ' background raises nothing.
-        If e.Button = Windows.Forms.MouseButtons.Left AndAlso MouseDownClickedItemI <> -1 AndAlso files.Count >= MouseDownClickedItemI Then
+        If e.Button = Windows.Forms.MouseButtons.Left AndAlso MouseDownClickedItemI <> -1 AndAlso files.Count > MouseDownClickedItemI Then
             RaiseEvent ItemDoubleClicked(files(MouseDownClickedItemI))
         End If
     End Sub
@@ -503,14 +507,14 @@ Public Class ctrlPlaylist
 
     Private Sub ctrlPlaylist_MouseDown(sender As Object, e As MouseEventArgs) Handles Me.MouseDown
 
-        ' The row rectangles are filled by Paint, so nothing is hit-tested before the first paint
-        ' that drew items.
-        If files.Count = 0 OrElse ItemRectangle Is Nothing Then Return
-
         MouseDownClickedItemI = -1
         MouseDownClearSelection = False
         MouseDownStartMove = False
         MouseDownClearSelectionSelectedI = -1
+
+        ' The row rectangles are filled by Paint, so nothing is hit-tested before the first paint
+        ' that drew items.
+        If files.Count = 0 OrElse ItemRectangle Is Nothing Then Return
 
         If e.Button = Windows.Forms.MouseButtons.Left Then
             Dim EnableMovingItems As Boolean = True
@@ -570,7 +574,7 @@ Public Class ctrlPlaylist
             If files(i).Selected Then
                 'wanneer we select op een item voor, doe dan ook maar vanaf vorige selectie gaan en alles ook selecteren
                 rStart = i
-                If i > Me.Width Then
+                If i > NewItemI Then
                     Exit For
                 End If
             End If
@@ -720,7 +724,11 @@ Public Class ctrlPlaylist
         If Me.Resizing Then Return
         ' The gradient is rebuilt from its two current colors whenever the client size differs
         ' from the brush rectangle, so it spans the whole control.
-        If BackBrush.Rectangle.Width <> Me.ClientRectangle.Width OrElse BackBrush.Rectangle.Height <> Me.ClientRectangle.Height Then Me.BackBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(Me.ClientRectangle.Width, Me.ClientRectangle.Bottom), BackBrush.LinearColors(0), BackBrush.LinearColors(1))
+        If BackBrush.Rectangle.Width <> Me.ClientRectangle.Width OrElse BackBrush.Rectangle.Height <> Me.ClientRectangle.Height Then
+            Dim OldBrush As Drawing2D.LinearGradientBrush = BackBrush
+            Me.BackBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(Me.ClientRectangle.Width, Me.ClientRectangle.Bottom), BackBrush.LinearColors(0), BackBrush.LinearColors(1))
+            OldBrush.Dispose()
+        End If
         With e.Graphics
             .FillRectangle(BackBrush, Me.ClientRectangle)
             mSize = .MeasureString("M", Font)
@@ -895,9 +903,8 @@ Public Class ctrlPlaylist
             fileall.Add(ppi.FilePath)
         Next
         Try
-            ' ASCII encoding turns characters outside ASCII into "?" in names and paths alike.
-            ' LoadM3UList reads with the same encoding. Any write error returns False.
-            IO.File.WriteAllLines(FilePath, fileall.ToArray, Encoding.ASCII)
+            ' Written as UTF-8, which LoadM3UList reads. Any write error returns False.
+            IO.File.WriteAllLines(FilePath, fileall.ToArray, New UTF8Encoding(False))
         Catch ex As Exception
             Return False
         End Try
@@ -908,7 +915,7 @@ Public Class ctrlPlaylist
     Private Function LoadM3UList(ByVal FilePath As String) As Boolean
         Dim filelist() As String
         Try
-            filelist = IO.File.ReadAllLines(FilePath, Encoding.ASCII)
+            filelist = IO.File.ReadAllLines(FilePath, Encoding.UTF8)
         Catch ex As Exception
             Return False
         End Try
@@ -931,9 +938,10 @@ Public Class ctrlPlaylist
                 'read files
                 If Strings.Left(FileHeaderLine, 8) = "#EXTINF:" Then
                     'give items size and title
-                    Dim WorkingString() As String = Split(FileHeaderLine, ",")
-                    ' A title containing a comma gives more than two parts. The entry is then
-                    ' dropped, and its path line is skipped because ReadItem is Nothing.
+                    Dim WorkingString() As String = Split(FileHeaderLine, ",", 2)
+                    ' The length ends at the first comma, so a title may contain commas. A line
+                    ' without a comma is dropped, and its path line is skipped because ReadItem is
+                    ' Nothing.
                     If WorkingString.Count = 2 Then
                         Dim TitleDash As String = WorkingString(1)
                         'check for - divider between artist and title
@@ -941,10 +949,10 @@ Public Class ctrlPlaylist
                         Dim TitleV As String
                         Dim SizeV As Integer
                         Try
-                            ' Only the first two dash-separated pieces are kept: "A - B - C" gives
-                            ' artist "A" and title "B".
-                            If InStr(TitleDash, "-") > 0 Then
-                                Dim ss() As String = Split(TitleDash, "-")
+                            ' The artist ends at the first " - ", as SaveM3UList writes it: "A - B - C"
+                            ' gives artist "A" and title "B - C".
+                            If InStr(TitleDash, " - ") > 0 Then
+                                Dim ss() As String = Split(TitleDash, " - ", 2)
                                 ArtistV = Trim(ss(0))
                                 TitleV = Trim(ss(1))
                             Else
@@ -1088,8 +1096,8 @@ Public Class ctrlPlaylist
                         Dim title As String
                         Dim artist As String
                         Try
-                            If InStr(FileName, "-") > 0 Then
-                                Dim ss() As String = Split(FileName, "-")
+                            If InStr(FileName, " - ") > 0 Then
+                                Dim ss() As String = Split(FileName, " - ", 2)
                                 artist = Trim(ss(0))
                                 title = Trim(ss(1))
                             Else

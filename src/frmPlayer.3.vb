@@ -153,7 +153,7 @@ Partial Public Class frmPlayer
 
     Private Sub CtrlPlaylist1_AddPlaylistClicked() Handles CtrlPlaylist1.AddPlaylistClicked
         OpenFileDialog1.AddExtension = True
-        OpenFileDialog1.DefaultExt = "*.pls;*.m3u"
+        OpenFileDialog1.DefaultExt = "m3u"
         OpenFileDialog1.Filter = "Playlists|*.pls;*.m3u|All files|*.*"
         OpenFileDialog1_OkPressed = False
         OpenFileDialog1.RestoreDirectory = True

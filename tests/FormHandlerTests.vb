@@ -238,4 +238,29 @@ Public Class FormHandlerTests
             Next
         End With
     End Sub
+
+    <Fact>
+    Public Sub PlaylistMouseOnAnEmptiedOrShrunkListRaisesNothing()
+        Dim Playlist As New ctrlPlaylist
+        AddHandler Playlist.ItemDoubleClicked, Sub(Item) Assert.Fail("A double-click on no row plays " & Item.Title)
+        Playlist.AddFilesToEndOfList(New List(Of AudioLibraryFileHolder) From {New AudioLibraryFileHolder("a.wav", "A", "One")})
+        Using Map As New Drawing.Bitmap(Playlist.Width, Playlist.Height), g As Drawing.Graphics = Drawing.Graphics.FromImage(Map)
+            Raise(Playlist, "OnPaint", New PaintEventArgs(g, Playlist.ClientRectangle))
+        End Using
+        ' A click on the only row, Delete, then a double-click: the row pressed is gone.
+        Raise(Playlist, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Raise(Playlist, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Raise(Playlist, "OnKeyUp", New KeyEventArgs(Keys.Delete))
+        Raise(Playlist, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+
+        ' A left-drag over the emptied list moves nothing.
+        Playlist.AddFilesToEndOfList(New List(Of AudioLibraryFileHolder) From {New AudioLibraryFileHolder("a.wav", "A", "One")})
+        Raise(Playlist, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Raise(Playlist, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Playlist.ClearPlaylist()
+        Raise(Playlist, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Raise(Playlist, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 5, 40, 0))
+        Raise(Playlist, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 5, 80, 0))
+        Assert.Equal(0, Playlist.TotalItems)
+    End Sub
 End Class

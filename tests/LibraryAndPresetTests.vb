@@ -59,6 +59,15 @@ Public Class LibraryAndPresetTests
         Assert.True(Reloaded.LoadPlaylist(Path.Combine(wDir, "first.m3u")))
         Reloaded.SaveM3UList(Path.Combine(wDir, "second.m3u"))
         Assert.Equal(Saved, File.ReadAllLines(Path.Combine(wDir, "second.m3u")))
+
+        ' Paths outside ASCII, and titles with a comma, are found again on load.
+        MakeWav(Path.Combine(wDir, "Björk.wav"), 0.5, 440)
+        Dim Wide As New ctrlPlaylist
+        Wide.AddFilesToEndOfList(New List(Of AudioLibraryFileHolder) From {New AudioLibraryFileHolder(Path.Combine(wDir, "Björk.wav"), "Björk", "Hello, Goodbye")})
+        Assert.True(Wide.SaveM3UList(Path.Combine(wDir, "wide.m3u")))
+        Dim WideBack As New ctrlPlaylist
+        Assert.True(WideBack.LoadPlaylist(Path.Combine(wDir, "wide.m3u")))
+        Assert.Equal(1, WideBack.TotalItems)
     End Sub
 
     <Fact>
