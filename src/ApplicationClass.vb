@@ -94,60 +94,69 @@ Public Class ApplicationClass
                 reader.Read()
             Loop
         Catch ex As Exception
+            If reader IsNot Nothing Then reader.Close()
             MsgBox(ex.Message, , "LoadSettings error")
             Return False
         End Try
-        Do While reader.Read
-            If reader.NodeType = Xml.XmlNodeType.Element Then
-                ' Names match without regard to case, and element order does not matter. Unknown
-                ' elements are skipped, and a missing one leaves its field unchanged.
-                Select Case LCase(reader.Name)
-                    Case LCase("LibraryScanFolders")
-                        LibraryScanFolders = reader.ReadString
-                    Case LCase("LibraryColumns")
-                        ' The list view must be assigned before LoadFromFile, as in SaveSettings.
-                        Me.LibaryListView_Settings.wList = frmAudioLibraryOBJ.ListView1
-                        Me.LibaryListView_Settings.LoadFromFile(reader, "LibraryColumns")
-                    Case LCase("Audio.InputDevice")
-                        Me.AudioSettings.RecDeviceName = reader.ReadString
-                    Case LCase("Audio.OutputDevice")
-                        Me.AudioSettings.DeviceName = reader.ReadString
-                    Case LCase("LastRun")
-                        Me.LastRun = Date.FromFileTime(reader.ReadString)
-                    Case LCase("FirstTimeRun")
-                        Me.FirstTimeRun = Util.ReadBoolean(reader)
-                    Case LCase("AllowBanners")
-                        Me.AllowBanners = Util.ReadBoolean(reader)
-                    Case LCase("Library.Left")
-                        App.AudioLibraryFormSettings.Left = Util.ReadFloat(reader)
-                    Case LCase("Library.Top")
-                        App.AudioLibraryFormSettings.Top = Util.ReadFloat(reader)
-                    Case LCase("Library.Width")
-                        App.AudioLibraryFormSettings.Width = Util.ReadFloat(reader)
-                    Case LCase("Library.Height")
-                        App.AudioLibraryFormSettings.Height = Util.ReadFloat(reader)
-                    Case LCase("Library.Visible")
-                        App.AudioLibraryFormSettings.Visible = Util.ReadBoolean(reader)
-                    Case LCase("Player.Left")
-                        App.PlayerFormSettings.Left = Util.ReadFloat(reader)
-                    Case LCase("Player.Top")
-                        App.PlayerFormSettings.Top = Util.ReadFloat(reader)
-                    Case LCase("Player.EQBand1Gain")
-                        Me.EQBand1Gain = Util.ReadFloat(reader)
-                    Case LCase("Player.EQBand2Gain")
-                        Me.EQBand2Gain = Util.ReadFloat(reader)
-                    Case LCase("Player.EQBand3Gain")
-                        Me.EQBand3Gain = Util.ReadFloat(reader)
-                    Case LCase("Player.EQBand4Gain")
-                        Me.EQBand4Gain = Util.ReadFloat(reader)
-                    Case LCase("Player.EQBand5Gain")
-                        Me.EQBand5Gain = Util.ReadFloat(reader)
-                    Case LCase("Player.EQGain")
-                        Me.EQGain = Util.ReadFloat(reader)
-                End Select
-            End If
-        Loop
-        reader.Close()
+        ' A file that can't be read to its end still leaves its reader closed, and the start goes on
+        ' with what was read, as with a file that can't be opened.
+        Try
+            Do While reader.Read
+                If reader.NodeType = Xml.XmlNodeType.Element Then
+                    ' Names match without regard to case, and element order does not matter. Unknown
+                    ' elements are skipped, and a missing one leaves its field unchanged.
+                    Select Case LCase(reader.Name)
+                        Case LCase("LibraryScanFolders")
+                            LibraryScanFolders = reader.ReadString
+                        Case LCase("LibraryColumns")
+                            ' The list view must be assigned before LoadFromFile, as in SaveSettings.
+                            Me.LibaryListView_Settings.wList = frmAudioLibraryOBJ.ListView1
+                            Me.LibaryListView_Settings.LoadFromFile(reader, "LibraryColumns")
+                        Case LCase("Audio.InputDevice")
+                            Me.AudioSettings.RecDeviceName = reader.ReadString
+                        Case LCase("Audio.OutputDevice")
+                            Me.AudioSettings.DeviceName = reader.ReadString
+                        Case LCase("LastRun")
+                            Me.LastRun = Date.FromFileTime(reader.ReadString)
+                        Case LCase("FirstTimeRun")
+                            Me.FirstTimeRun = Util.ReadBoolean(reader)
+                        Case LCase("AllowBanners")
+                            Me.AllowBanners = Util.ReadBoolean(reader)
+                        Case LCase("Library.Left")
+                            App.AudioLibraryFormSettings.Left = Util.ReadFloat(reader)
+                        Case LCase("Library.Top")
+                            App.AudioLibraryFormSettings.Top = Util.ReadFloat(reader)
+                        Case LCase("Library.Width")
+                            App.AudioLibraryFormSettings.Width = Util.ReadFloat(reader)
+                        Case LCase("Library.Height")
+                            App.AudioLibraryFormSettings.Height = Util.ReadFloat(reader)
+                        Case LCase("Library.Visible")
+                            App.AudioLibraryFormSettings.Visible = Util.ReadBoolean(reader)
+                        Case LCase("Player.Left")
+                            App.PlayerFormSettings.Left = Util.ReadFloat(reader)
+                        Case LCase("Player.Top")
+                            App.PlayerFormSettings.Top = Util.ReadFloat(reader)
+                        Case LCase("Player.EQBand1Gain")
+                            Me.EQBand1Gain = Util.ReadFloat(reader)
+                        Case LCase("Player.EQBand2Gain")
+                            Me.EQBand2Gain = Util.ReadFloat(reader)
+                        Case LCase("Player.EQBand3Gain")
+                            Me.EQBand3Gain = Util.ReadFloat(reader)
+                        Case LCase("Player.EQBand4Gain")
+                            Me.EQBand4Gain = Util.ReadFloat(reader)
+                        Case LCase("Player.EQBand5Gain")
+                            Me.EQBand5Gain = Util.ReadFloat(reader)
+                        Case LCase("Player.EQGain")
+                            Me.EQGain = Util.ReadFloat(reader)
+                    End Select
+                End If
+            Loop
+        Catch ex As Exception
+            MsgBox(ex.Message, , "LoadSettings error")
+            Return False
+        Finally
+            reader.Close()
+        End Try
         Return True
     End Function
     Public Function Init(Optional ByVal CallLoadSettings As Boolean = True) As Boolean

@@ -361,8 +361,9 @@ Public Class ProjectClass
         Recorder.Stop()
         Player.Stop()
         ' The clone is pushed before the new take is added, so Undo brings back the list without
-        ' this take.
+        ' this take. A new take drops what could be redone.
         UndoList.Push(VoiceFileList.GetCloneObj)
+        RedoList.Clear()
         RaiseEvent UndoUpdated()
         wVoiceFileList.AddRecording(WorkPath & "\" & AudioFileCounter & ".wma", RecStartTime, -1)
         ' The counter only moves after the take is added. Until then, RecordStart and RecordStop
@@ -476,6 +477,8 @@ Public Class ProjectClass
             i += wStep
         End While
         Runtime.InteropServices.Marshal.FreeHGlobal(pBuffer)
+        VoiceFilePUSHPlayer.Stop()
+        BASSMain.BASS_StreamFree(VoiceFilePUSHPlayer.OutStream)
         BASSMain.BASS_StreamFree(vMusicFile)
         BASSMain.BASS_StreamFree(vMusicMixStream)
         BASSMain.BASS_StreamFree(vVoiceMixStream)
@@ -570,103 +573,112 @@ Public Class ProjectClass
                 xr.Read()
             Loop
         Catch ex As Exception
+            If xr IsNot Nothing Then xr.Close()
             MsgBox(ex.Message)
             Return False
         End Try
 
-        Do While xr.Read
-            If xr.NodeType = XmlNodeType.Element Then
-                ' Names are matched without regard to case. Unknown elements are ignored, and
-                ' missing ones keep their current values.
-                Select Case LCase(xr.Name)
-                    Case LCase("MusicFile")
-                        wMusicFile = xr.ReadString
+        ' A file that can't be read to its end is closed and fails the load like one that can't be
+        ' opened.
+        Try
+            Do While xr.Read
+                If xr.NodeType = XmlNodeType.Element Then
+                    ' Names are matched without regard to case. Unknown elements are ignored, and
+                    ' missing ones keep their current values.
+                    Select Case LCase(xr.Name)
+                        Case LCase("MusicFile")
+                            wMusicFile = xr.ReadString
 
-                    Case LCase("AudioFileCounter")
-                        AudioFileCounter = Util.ReadFloat(xr)
-
-
-                    Case LCase("MusicLevel")
-                        wMusicLevel = Util.ReadFloat(xr)
-
-                    Case LCase("VoiceLevel")
-                        wVoiceLevel = Util.ReadFloat(xr)
-
-                    Case LCase("Pitch")
-                        wPitch = Util.ReadFloat(xr)
-
-                    Case LCase("Tempo")
-                        wTempo = Util.ReadFloat(xr)
+                        Case LCase("AudioFileCounter")
+                            AudioFileCounter = Util.ReadFloat(xr)
 
 
-                    Case LCase("Balance")
-                        wBalance = Util.ReadFloat(xr)
-                    Case LCase("AudioLibrarySettings.isDefaultProject")
-                        AudioLibrarySettings.IsDefaultProject = Util.ReadBoolean(xr)
+                        Case LCase("MusicLevel")
+                            wMusicLevel = Util.ReadFloat(xr)
 
-                    Case LCase("VoiceFX")
-                        VoiceFX.LoadSettings(xr, "VoiceFX", False)
-                    Case LCase("MusicFX")
-                        MusicFX.LoadSettings(xr, "MusicFX", True)
-                    Case LCase("VoiceFilesList")
-                        wVoiceFileList.LoadFromXML(xr, "VoiceFilesList")
+                        Case LCase("VoiceLevel")
+                            wVoiceLevel = Util.ReadFloat(xr)
 
-                    Case LCase("VoiceGain")
-                        wVoiceGainDB = Util.ReadFloat(xr)
+                        Case LCase("Pitch")
+                            wPitch = Util.ReadFloat(xr)
 
-                    Case LCase("Mark0")
-                        wMarks(0) = Util.ReadFloat(xr)
+                        Case LCase("Tempo")
+                            wTempo = Util.ReadFloat(xr)
 
-                    Case LCase("Mark1")
-                        wMarks(1) = Util.ReadFloat(xr)
 
-                    Case LCase("Mark2")
-                        wMarks(2) = Util.ReadFloat(xr)
+                        Case LCase("Balance")
+                            wBalance = Util.ReadFloat(xr)
+                        Case LCase("AudioLibrarySettings.isDefaultProject")
+                            AudioLibrarySettings.IsDefaultProject = Util.ReadBoolean(xr)
 
-                    Case LCase("Mark3")
-                        wMarks(3) = Util.ReadFloat(xr)
+                        Case LCase("VoiceFX")
+                            VoiceFX.LoadSettings(xr, "VoiceFX", False)
+                        Case LCase("MusicFX")
+                            MusicFX.LoadSettings(xr, "MusicFX", True)
+                        Case LCase("VoiceFilesList")
+                            wVoiceFileList.LoadFromXML(xr, "VoiceFilesList")
 
-                    Case LCase("Mark4")
-                        wMarks(4) = Util.ReadFloat(xr)
+                        Case LCase("VoiceGain")
+                            wVoiceGainDB = Util.ReadFloat(xr)
 
-                    Case LCase("Mark5")
-                        wMarks(5) = Util.ReadFloat(xr)
+                        Case LCase("Mark0")
+                            wMarks(0) = Util.ReadFloat(xr)
 
-                    Case LCase("Mark6")
-                        wMarks(6) = Util.ReadFloat(xr)
+                        Case LCase("Mark1")
+                            wMarks(1) = Util.ReadFloat(xr)
 
-                    Case LCase("Mark7")
-                        wMarks(7) = Util.ReadFloat(xr)
+                        Case LCase("Mark2")
+                            wMarks(2) = Util.ReadFloat(xr)
 
-                    Case LCase("Mark8")
-                        wMarks(8) = Util.ReadFloat(xr)
+                        Case LCase("Mark3")
+                            wMarks(3) = Util.ReadFloat(xr)
 
-                    Case LCase("Mark9")
-                        wMarks(9) = Util.ReadFloat(xr)
+                        Case LCase("Mark4")
+                            wMarks(4) = Util.ReadFloat(xr)
 
-                    Case LCase("stem0Level")
-                        _stemLevel(0) = Util.ReadFloat(xr)
-                    Case LCase("stem1Level")
-                        _stemLevel(1) = Util.ReadFloat(xr)
-                    Case LCase("stem2Level")
-                        _stemLevel(2) = Util.ReadFloat(xr)
-                    Case LCase("stem3Level")
-                        _stemLevel(3) = Util.ReadFloat(xr)
+                        Case LCase("Mark5")
+                            wMarks(5) = Util.ReadFloat(xr)
 
-                    Case LCase("stem0Balance")
-                        _stemBalance(0) = Util.ReadFloat(xr)
-                    Case LCase("stem1Balance")
-                        _stemBalance(1) = Util.ReadFloat(xr)
-                    Case LCase("stem2Balance")
-                        _stemBalance(2) = Util.ReadFloat(xr)
-                    Case LCase("stem3Balance")
-                        _stemBalance(3) = Util.ReadFloat(xr)
+                        Case LCase("Mark6")
+                            wMarks(6) = Util.ReadFloat(xr)
 
-                End Select
-            End If
+                        Case LCase("Mark7")
+                            wMarks(7) = Util.ReadFloat(xr)
 
-        Loop
-        xr.Close()
+                        Case LCase("Mark8")
+                            wMarks(8) = Util.ReadFloat(xr)
+
+                        Case LCase("Mark9")
+                            wMarks(9) = Util.ReadFloat(xr)
+
+                        Case LCase("stem0Level")
+                            _stemLevel(0) = Util.ReadFloat(xr)
+                        Case LCase("stem1Level")
+                            _stemLevel(1) = Util.ReadFloat(xr)
+                        Case LCase("stem2Level")
+                            _stemLevel(2) = Util.ReadFloat(xr)
+                        Case LCase("stem3Level")
+                            _stemLevel(3) = Util.ReadFloat(xr)
+
+                        Case LCase("stem0Balance")
+                            _stemBalance(0) = Util.ReadFloat(xr)
+                        Case LCase("stem1Balance")
+                            _stemBalance(1) = Util.ReadFloat(xr)
+                        Case LCase("stem2Balance")
+                            _stemBalance(2) = Util.ReadFloat(xr)
+                        Case LCase("stem3Balance")
+                            _stemBalance(3) = Util.ReadFloat(xr)
+
+                    End Select
+                End If
+
+            Loop
+        Catch ex As Exception
+            MsgBox(ex.Message)
+            Return False
+        Finally
+            xr.Close()
+        End Try
 
         ' The player is rebuilt from the loaded values. The setters below push each value into the
         ' new player, and they also set FileChanged.
@@ -711,6 +723,7 @@ Public Class ProjectClass
         FileChanged = True
         ' The clone makes clearing undoable.
         UndoList.Push(VoiceFileList.GetCloneObj)
+        RedoList.Clear()
         RaiseEvent UndoUpdated()
         VoiceFileList = New VoiceFilesListClass()
         RaiseEvent VoiceFileListChanged()

@@ -255,6 +255,8 @@ Public Class frmAudioLibrary
 REstartFilter:
         filterRestart = False
         Try
+            ' What an abandoned pass added to the new search's collection is dropped.
+            filterResultsCOL.Clear()
             'On every file
             FilterString = Trim(FilterString)
 
@@ -283,6 +285,7 @@ REstartFilter:
                     If match Then filterResultsCOL.Add(tmpAudioFile)
 
             Next
+            If filterRestart Then GoTo REstartFilter
             filterMSG.SetMessage("Finished", Util_ThreadMessage.MessageTypeEnum.MustRead)
 
         Catch ex As ThreadAbortException

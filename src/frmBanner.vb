@@ -23,7 +23,7 @@ Public Class frmBanner
         Try
 
             ' Get the "href" attribute for the current element 
-            Dim szHref As String = WebBrowser1.Document.ActiveElement.GetAttribute("href")
+            Dim szHref As String = WebBrowser1.Document?.ActiveElement?.GetAttribute("href")
             ' open only web addresses in the default browser
             Dim target As Uri = Nothing
             ' Only absolute http or https addresses go to the default browser; other links are

@@ -112,7 +112,9 @@ Partial Public Class frmPlayer
                 Dim frmBnr As New frmBanner With {.ClientSize = New Size(bWidth, bHeight + 20)}
                 frmBnr.WebBrowser1.Height = bHeight
 
-                frmBnr.WebBrowser1.Navigate(ApplicationClass.BannerFile)
+                ' The banner is shown from its own address, not from the downloaded copy, so it
+                ' does not get a local file's rights.
+                frmBnr.WebBrowser1.Navigate(My.Settings.BannerURL)
                 frmBnr.ShowDialog(Me)
             End If
         Catch ex As Exception
@@ -286,7 +288,7 @@ Partial Public Class frmPlayer
     End Sub
 #Region "Balance and Tempo"
     Private Sub hscrollBalance_Scroll(sender As Object, e As ScrollEventArgs) Handles hscrollBalance.Scroll
-        If Not ScrollBars_LoadMode Then
+        If Not ScrollBars_LoadMode AndAlso Project IsNot Nothing Then
             Project.Balance = UTIL_FixValue(hscrollBalance.Value / 100.0#, -1, 1)
         End If
         Dim vSliderPos As Integer = hscrollBalance.Value
@@ -474,12 +476,12 @@ Partial Public Class frmPlayer
         Dim trkIndex As Integer = trk.Tag
         Dim tVal = trk.Value / trk.Maximum
         If Project IsNot Nothing Then
+            Project.StemLevel(trkIndex) = tVal
             Dim Total As Double = 0
             For i = 0 To 3
                 Total += Project.StemLevel(i)
             Next
             If Total <> 4 Then chkEnableStemSeparation.Checked = True
-            Project.StemLevel(trkIndex) = tVal
         End If
     End Sub
     Private Sub ProjectEvents_ProjectCreated() Handles ProjectEvents.ProjectCreated

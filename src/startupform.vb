@@ -5,6 +5,7 @@ Public Class StartUpForm
     Private recorder As RecorderClass
     Private vpObj As VoiceFilesPlayerClass
     Private mPlayer As PlayerClass
+    Private vpMix As Integer
     Dim FX As New FXCollectionClass
 
     ''' <summary>
@@ -35,7 +36,7 @@ Public Class StartUpForm
     End Sub
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
-        vpObj.Stop()
+        vpObj?.Stop()
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
@@ -44,8 +45,12 @@ Public Class StartUpForm
 
         Dim clock As New PlayerClockClass
 
+        ' The previous click's voice player is stopped and its mixer freed.
+        vpObj?.Stop()
+        BassMain.BASS_StreamFree(vpMix)
         ' Stereo mixer at the device rate; the voice player is added below as its only source.
         Dim mix As Integer = BassMix.BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, 0)
+        vpMix = mix
         Dim reverbFx As New FXReverbClass
 
         vList.AddRecording("D:\Temp\ClassTest\base.mp3", 0, -1)
@@ -107,7 +112,7 @@ Public Class StartUpForm
     End Sub
 
     Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click
-        recorder.Stop()
+        recorder?.Stop()
     End Sub
 
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
@@ -121,8 +126,9 @@ Public Class StartUpForm
 
     Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox1.CheckedChanged
         Dim chk As CheckBox = CType(sender, CheckBox)
-        ' A zero mixer handle means no stream to apply effects to, so the flag is left as it was.
-        If mPlayer.BassMixHandle = 0 Then Return
+        ' No player yet, or a zero mixer handle, means no stream to apply effects to, so the flag is
+        ' left as it was.
+        If mPlayer Is Nothing OrElse mPlayer.BassMixHandle = 0 Then Return
         If chk.Checked = True Then
             FX.Reverb.Enabled = True
             FX.StreamRestartFX()
@@ -134,12 +140,12 @@ Public Class StartUpForm
     End Sub
 
     Private Sub Button8_Click(sender As Object, e As EventArgs) Handles Button8.Click
-        mPlayer.Stop()
+        mPlayer?.Stop()
     End Sub
 
     Private Sub CheckBox2_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox2.CheckedChanged
         Dim chk As CheckBox = CType(sender, CheckBox)
-        If mPlayer.BassMixHandle = 0 Then Return
+        If mPlayer Is Nothing OrElse mPlayer.BassMixHandle = 0 Then Return
         If chk.Checked = True Then
             FX.Delay.Enabled = True
             FX.StreamRestartFX()
@@ -152,7 +158,7 @@ Public Class StartUpForm
 
     Private Sub CheckBox4_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox4.CheckedChanged
         Dim chk As CheckBox = CType(sender, CheckBox)
-        If mPlayer.BassMixHandle = 0 Then Return
+        If mPlayer Is Nothing OrElse mPlayer.BassMixHandle = 0 Then Return
         If chk.Checked = True Then
             FX.BassReduction.Enabled = True
             FX.StreamRestartFX()
@@ -166,7 +172,7 @@ Public Class StartUpForm
 
     Private Sub CheckBox5_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox5.CheckedChanged
         Dim chk As CheckBox = CType(sender, CheckBox)
-        If mPlayer.BassMixHandle = 0 Then Return
+        If mPlayer Is Nothing OrElse mPlayer.BassMixHandle = 0 Then Return
         If chk.Checked = True Then
             FX.VoiceReduction.Enabled = True
             FX.StreamRestartFX()
@@ -179,7 +185,7 @@ Public Class StartUpForm
 
     Private Sub CheckBox3_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox3.CheckedChanged
         Dim chk As CheckBox = CType(sender, CheckBox)
-        If mPlayer.BassMixHandle = 0 Then Return
+        If mPlayer Is Nothing OrElse mPlayer.BassMixHandle = 0 Then Return
         If chk.Checked = True Then
             FX.EQ.Enabled = True
             ' The preset name is set before StreamRestartFX so the restart uses it.
@@ -252,7 +258,7 @@ Public Class StartUpForm
         While myPush.Push
             last_time = DateAndTime.Timer
 
-            While (DateAndTime.Timer - last_time) > 0.1
+            While (DateAndTime.Timer - last_time) < 0.1
                 Application.DoEvents()
             End While
 

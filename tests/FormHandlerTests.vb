@@ -207,6 +207,42 @@ Public Class FormHandlerTests
     End Sub
 
     <Fact>
+    Public Sub BalanceSliderAndResetWorkWithOrWithoutAProject()
+        NewSong(2)
+        ScrollTo(Player.hscrollBalance, 50)
+        Assert.Equal(0.5, Project.Balance)
+        ' A song that could not be opened leaves no project.
+        Dim Current As ProjectClass = Project
+        Project = Nothing
+        Try
+            ScrollTo(Player.hscrollBalance, 30)
+            Raise(Player.btnResetBalance, "OnClick", EventArgs.Empty)
+            Assert.Equal("Center", Player.Label31.Text)
+        Finally
+            Project = Current
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StartUpFormStopsAndEffectsWorkBeforeAnyPlayerAndPushesArePaced()
+        EnsureStarted()
+        Using Form As New StartUpForm
+            ' Its stop buttons and effect boxes, before the buttons that make the players.
+            For Each Handler In {"Button3_Click", "Button6_Click", "Button8_Click"}
+                Invoke(Form, Handler, Form, EventArgs.Empty)
+            Next
+            For Each Box In {Form.CheckBox1, Form.CheckBox2, Form.CheckBox3, Form.CheckBox4, Form.CheckBox5}
+                Box.Checked = True
+            Next
+            ' Button14's takes end at 11 s (missing files push silence): about 20 pushes of 100000
+            ' bytes, 0.1 s apart.
+            Dim Watch As Stopwatch = Stopwatch.StartNew
+            Invoke(Form, "Button14_Click", Form, EventArgs.Empty)
+            Assert.InRange(Watch.Elapsed.TotalSeconds, 1.5, 4.0)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MicrophoneControlsAndTheMixerFollowEachOther()
         EnsureStarted()
         Dim Locked = GetType(pbMicX).GetField("LockChanges", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)

@@ -51,6 +51,7 @@ Public Class LibraryWindowTests
         Dim Others As New AudioLibraryFileHolder("/filter/2.mp3", "The Beatles", "Help!") With {.Year = "1965"}
         AudioLibrary.AddFileToList(Beatles)
         AudioLibrary.AddFileToList(Others)
+        Dim Library As Collection = AudioLibrary.AudioFilesList
         Try
             frmAudioLibraryOBJ.TextBox1.Text = "beat 1969"
             For i As Integer = 1 To 100
@@ -59,7 +60,23 @@ Public Class LibraryWindowTests
             Next
             Dim Shown = frmAudioLibraryOBJ.ListView1.Items.Cast(Of ListViewItem).Select(Function(x) x.Tag).ToList
             Assert.Equal({Beatles}, Shown)
+
+            ' Typing on while a pass over a big library runs shows what the new words find.
+            AudioLibrary.AudioFilesList = New Collection
+            For i As Integer = 1 To 100000
+                AudioLibrary.AudioFilesList.Add(New AudioLibraryFileHolder("/filter/many/" & i & ".mp3", "Other", "Song"))
+            Next
+            AudioLibrary.AudioFilesList.Add(Beatles)
+            frmAudioLibraryOBJ.TextBox1.Text = "zzz"
+            Threading.Thread.Sleep(20)
+            frmAudioLibraryOBJ.TextBox1.Text = "beat 1969"
+            For i As Integer = 1 To 200
+                Wait(20)
+                If Not frmAudioLibraryOBJ.FilterFilesTimer.Enabled Then Exit For
+            Next
+            Assert.Equal({Beatles}, frmAudioLibraryOBJ.ListView1.Items.Cast(Of ListViewItem).Select(Function(x) x.Tag))
         Finally
+            AudioLibrary.AudioFilesList = Library
             AudioLibrary.AudioFilesList.Remove(Beatles.FilePath)
             AudioLibrary.AudioFilesList.Remove(Others.FilePath)
             frmAudioLibraryOBJ.TextBox1.Text = ""

@@ -63,6 +63,11 @@ Public Class ProjectTests
         Assert.Equal(0.0, Project.VoiceFileList.GetLength)
         Project.Undo()
         Assert.Equal(1, Project.VoiceFileList.GetFileCollection.Count)
+        ' A take recorded after an undo stays when Redo is pressed.
+        Project.Undo()
+        RecordTake(1.0, 300)
+        Project.Redo()
+        Assert.Equal({1.0}, Project.VoiceFileList.GetFileCollection.Cast(Of VoiceFileClass).Select(Function(x) x.StartTime))
     End Sub
 
     <Fact>
