@@ -93,9 +93,9 @@ Public Class RecorderClass
         'Get the current BASS mixer buffer size
         Dim BASSMixerBuffersize = BASSMain.BASS_GetConfig(0)
         BytesToDiscard = (wInfo.latency + BASSMixerBuffersize) * 44.1 * Channels * 2
-        ' This converts latency in milliseconds to bytes at 44.1 samples per ms and 2 bytes per
-        ' sample. For example, 20 ms in stereo gives 20 × 44.1 × 2 × 2 = 3528 bytes.
-        BytesToDiscard = (wInfo.latency) * 44.1 * Channels * 2
+        ' This converts latency in milliseconds to bytes at Freq / 1000 samples per ms and 2 bytes
+        ' per sample. For example, 20 ms at 44100 Hz in stereo gives 20 × 44.1 × 2 × 2 = 3528 bytes.
+        BytesToDiscard = (wInfo.latency) * Freq / 1000 * Channels * 2
 
 
         'Start recording
@@ -116,6 +116,7 @@ Public Class RecorderClass
                     InitError = "BASS_ERROR_UNKNOWN"
             End Select
             BASSMain.BASS_RecordFree()
+            BASSWMA.BASS_WMA_EncodeClose(encHandle)
             Return False
         End If
 
@@ -225,12 +226,12 @@ REC:
 
     ''' <summary>
     ''' The device is stopped first, then the writer thread is aborted and given up to 1 s to
-    ''' finish. The encoder is closed last, so the file is finalised after the final write.
+    ''' write what the device still holds. The device is freed and the encoder closed last, so
+    ''' the file is finalised after the final write.
     ''' </summary>
     Public Sub [Stop]()
         If (initialized = True) Then
             BASSMain.BASS_ChannelStop(recHandle)
-            BASSMain.BASS_RecordFree()
         End If
         If (isRecording = True) Then
 
@@ -241,6 +242,7 @@ REC:
         End If
         'Close the file
         If (initialized = True) Then
+            BASSMain.BASS_RecordFree()
             BASSWMA.BASS_WMA_EncodeClose(encHandle)
 
             initialized = False

@@ -106,8 +106,8 @@ Public Class RecorderClassV2
                 BytesToDiscard = (INF.latency + playbackBufferLatency) * 44.1 * Channels * 2
 
                 ' Only this assignment is kept, so latency counts once. Worked number: latency 20,
-                ' Channels 2 gives 20 * 44.1 * 2 * 2 = 3528 bytes.
-                BytesToDiscard = INF.latency * 44.1 * Channels * 2
+                ' Freq 44100, Channels 2 gives 20 * 44.1 * 2 * 2 = 3528 bytes.
+                BytesToDiscard = INF.latency * Freq / 1000 * Channels * 2
                 recHandle = BASSMain.BASS_RecordStart(Freq, Channels, 0, 0, 0)
 
                 If recHandle <> 0 Then
@@ -129,9 +129,9 @@ Public Class RecorderClassV2
                     tiempoDif = DateAndTime.Timer - tiempo0
 
                     tiempoDif = Util.UTIL_FixValue(tiempoDif, 0, 1000)
-                    ' Timer is in seconds. Worked number: a 0.5 s wait gives 22.05, stored as 22,
-                    ' which rounds to 24.
-                    BytesToDiscard += util_FixByteNumber(tiempoDif * 44.1)
+                    ' Timer is in seconds. Worked number: a 0.5 s wait at 44100 Hz in stereo gives
+                    ' 0.5 * 44100 * 2 * 2 = 88200 bytes.
+                    BytesToDiscard += util_FixByteNumber(tiempoDif * Freq * Channels * 2)
                     'finally, return should be all good, we didn't get in any trouble
                     initialized = True
                     InitRecording = True
@@ -152,9 +152,10 @@ Public Class RecorderClassV2
                         Case BASS_ERROR_UNKNOWN
                             InitError = "BASS_ERROR_UNKNOWN"
                     End Select
-                    ' The record device is freed on failure, so a later InitRecording can call
-                    ' BASS_RecordInit again.
+                    ' The record device is freed and the encoder closed on failure, so a later
+                    ' InitRecording can call BASS_RecordInit again.
                     BASSMain.BASS_RecordFree()
+                    BASSWMA.BASS_WMA_EncodeClose(encHandle)
                 End If
 
             Else
@@ -271,6 +272,9 @@ Public Class RecorderClassV2
                     End If
                 End If
             Catch ex As Threading.ThreadAbortException
+                ' The abort is cancelled, else Mono raises it again at the end of the first
+                ' SyncLock below and what's left is not all queued.
+                Threading.Thread.ResetAbort()
                 'encode whats left
                 SilenceBuffer = BASSMain.BASS_ChannelGetData(recHandle, IntPtr.Zero, 0)
                 SyncLock threadLock
@@ -321,6 +325,7 @@ Public Class RecorderClassV2
             'if we have a buffer we write it
             If tempEncBuf IsNot Nothing Then
                 BASSWMA.BASS_WMA_EncodeWrite(encHandle, tempEncBuf.ReadAddress, tempEncBuf.BytesWritten)
+                Marshal.FreeHGlobal(tempEncBuf.ReadAddress)
             End If
 
             'check for end thread bit set
@@ -352,9 +357,8 @@ Public Class RecorderClassV2
     Public Sub [Stop]()
 
         If initialized = True Then
-            'ok, stop recording the audio and free device
+            'ok, stop recording the audio
             BASSMain.BASS_ChannelStop(recHandle)
-            BASSMain.BASS_RecordFree()
         End If
         If isRecording = True Then
             'we should end the recording thread
@@ -370,7 +374,9 @@ Public Class RecorderClassV2
 
         End If
         If initialized = True Then
-            ' Closed only after the encoder thread is joined, so no write follows the close.
+            ' Freed and closed only after both threads are joined, so the recorder thread drains
+            ' the device and no write follows the close.
+            BASSMain.BASS_RecordFree()
             BASSWMA.BASS_WMA_EncodeClose(encHandle)
             initialized = False
         End If

@@ -81,9 +81,10 @@ Public Class frmConfig
         FolderBrowserDialog1.ShowDialog(Me)
         If FolderBrowserDialog1.SelectedPath <> "" Then
             For Each wPath In ListBox1.Items
-                ' Any listed folder that is a case-insensitive prefix of the chosen path blocks
-                ' it, so "C:\Music" also rejects "c:\music\rock".
-                If Len(FolderBrowserDialog1.SelectedPath) >= Len(wPath) And Strings.Left(LCase(wPath), Len(wPath)) = Strings.Left(LCase(FolderBrowserDialog1.SelectedPath), Len(wPath)) Then
+                ' Any listed folder that is a case-insensitive prefix of the chosen path, ending at
+                ' a folder separator, blocks it, so "C:\Music" also rejects "c:\music\rock" but
+                ' not "C:\Music2".
+                If Len(FolderBrowserDialog1.SelectedPath) >= Len(wPath) And Strings.Left(LCase(wPath), Len(wPath)) = Strings.Left(LCase(FolderBrowserDialog1.SelectedPath), Len(wPath)) And (InStr("\/", Mid(FolderBrowserDialog1.SelectedPath & "\", Len(wPath) + 1, 1)) > 0 Or InStr("\/", Strings.Right(wPath, 1)) > 0) Then
                     MsgBox("Folder already in list:" & vbCrLf & wPath)
                     Exit Sub
                 End If
@@ -127,12 +128,13 @@ Public Class frmConfig
             End If
             If BASSMain.BASS_SetDevice(wID) = 0 Then
                 MsgBox("Error setting new output device", MsgBoxStyle.Exclamation)
-            End If
-            BASSMain.BASS_Start()
-            App.AudioSettings.DeviceName = ListBox3.SelectedItem
-            frmPlayer.PbMicX1.MixerSelect = wID - 1
+            Else
+                BASSMain.BASS_Start()
+                App.AudioSettings.DeviceName = ListBox3.SelectedItem
+                frmPlayer.PbMicX1.MixerSelect = wID - 1
 
-            Project.UpdateOutStream_Device()
+                Project.UpdateOutStream_Device()
+            End If
         End If
         App.AudioSettings.RecDeviceName = ListBox2.SelectedItem
 
@@ -243,9 +245,9 @@ Public Class frmConfig
                     wL_Level = 0
                     wR_Level = 0
                     Do While n - wStart < wGroupSize And n < samples
-                        If Math.Abs(arr(n)) > wL_Level Then wL_Level = Math.Abs(arr(n))
+                        If Math.Abs(CInt(arr(n))) > wL_Level Then wL_Level = Math.Abs(CInt(arr(n)))
                         n += 1
-                        If Math.Abs(arr(n)) > wR_Level Then wR_Level = Math.Abs(arr(n))
+                        If Math.Abs(CInt(arr(n))) > wR_Level Then wR_Level = Math.Abs(CInt(arr(n)))
                         n += 1
                     Loop
                     totL += wL_Level * wL_Level

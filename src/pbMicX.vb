@@ -642,6 +642,8 @@ Partial Friend Class pbMicX
 				End If
 			End If
 		Next i
+		' No microphone among the destination's sources.
+		GetMicLine = pb_MIXER_RETURN_STATE.InvalidLine
 
 	End Function
 

@@ -92,6 +92,17 @@ Public Class LibraryWindowTests
         Assert.Equal({"Stand-in output"}, Options.ListBox3.Items.Cast(Of String))
         Assert.Equal({"Stand-in input"}, Options.ListBox2.Items.Cast(Of String))
         Options.ListBox2.SelectedIndex = 0
+        ' The input test measures a clipped input, whose left samples are all -32768.
+        Dim Input As String = Path.Combine(NewTempDir(), "clipped.wav")
+        MakeWav(Input, 1, 1000, 0, 0)
+        Dim Bytes As Byte() = File.ReadAllBytes(Input)
+        For i As Integer = 45 To Bytes.Length - 1 Step 4 : Bytes(i) = &H80 : Next
+        File.WriteAllBytes(Input, Bytes)
+        Environment.SetEnvironmentVariable("BASS_STUB_INPUT_WAV", Input)
+        Options.BtnTestInput.PerformClick()
+        Threading.Thread.Sleep(200)
+        Invoke(Options, "RecTestTimer_Tick", Nothing, EventArgs.Empty)
+        Environment.SetEnvironmentVariable("BASS_STUB_INPUT_WAV", Nothing)
         Options.ListBox3.SelectedIndex = 0
         Options.btn_OK.PerformClick()
         Assert.Equal("Stand-in output", App.AudioSettings.DeviceName)

@@ -46,6 +46,23 @@ Public Class ProjectTests
         Assert.InRange(Peaks(0), 11000, 12100)
         Assert.Equal(0, Peaks(1))
         Assert.True(Project.NewRecordingAdded)
+        ' A take shorter than one batch of the recorder keeps its audio.
+        Assert.InRange(PeakLevels(RecordTake(2.0, 100).Filename, 0, 0.02)(0), 11000, 12100)
+    End Sub
+
+    <Fact>
+    Public Sub RecorderClassKeepsTheAudioStillInTheDeviceAtStop()
+        EnsureStarted()
+        Dim Input As String = Path.Combine(NewTempDir(), "input.wav"), Output As String = Path.Combine(NewTempDir(), "take.wma")
+        MakeWav(Input, 5, 1000, 12000, 0)
+        Environment.SetEnvironmentVariable("BASS_STUB_INPUT_WAV", Input)
+        Dim Recorder As New RecorderClass(Output, 44100, 2, -1)
+        Assert.True(Recorder.InitRecording())
+        Recorder.Start()
+        Wait(100)
+        Recorder.Stop()
+        Environment.SetEnvironmentVariable("BASS_STUB_INPUT_WAV", Nothing)
+        Assert.InRange(PeakLevels(Output, 0, 0.02)(0), 11000, 12100)
     End Sub
 
     <Fact>
