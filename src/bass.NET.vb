@@ -16,6 +16,8 @@ Partial Public Class frmPlayer
             Project.Player.Free()
             Project = Nothing
             Me.LoadCreateDefaultProject(Item.FilePath)
+            ' A song that can't be loaded leaves an empty project, as New project does.
+            If Project Is Nothing Then CreateNewProject()
             ' The newly loaded project starts unchanged, so the next song switch does not
             ' prompt to save it.
             Project.FileChanged = False

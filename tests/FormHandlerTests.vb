@@ -211,7 +211,7 @@ Public Class FormHandlerTests
         NewSong(2)
         ScrollTo(Player.hscrollBalance, 50)
         Assert.Equal(0.5, Project.Balance)
-        ' A song that could not be opened leaves no project.
+        ' With no project, as the handlers that check for one allow.
         Dim Current As ProjectClass = Project
         Project = Nothing
         Try
@@ -221,6 +221,21 @@ Public Class FormHandlerTests
         Finally
             Project = Current
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickOnAMissingSongLeavesAnEmptyProject()
+        NewSong(2)
+        Dim Gone As New ctrlPlaylist.MusicFileItem(New AudioLibraryFileHolder(IO.Path.Combine(NewTempDir(), "gone.wav"), "A", "Gone"))
+        ' "File not found" is answered as a user would.
+        Dim Closer As New Timer With {.Interval = 300}
+        AddHandler Closer.Tick, Sub() Application.OpenForms.OfType(Of Form).Where(Function(f) f.Modal).ToList.ForEach(Sub(f) f.Close())
+        Closer.Start()
+        Invoke(Player, "CtrlPlaylist1_ItemDoubleClicked", Gone)
+        Closer.Stop()
+        Assert.NotNull(Project)
+        Assert.Equal("", Project.MusicFile)
+        Invoke(Player, "StopPlaybackOrRecording")
     End Sub
 
     <Fact>
