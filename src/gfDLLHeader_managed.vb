@@ -94,9 +94,9 @@ Module gfDLLHeader_managed
             ' Peaks start at 0, so only positive sample values count toward the level.
             Dim lMaxLeft As Integer = 0
             Dim lMaxRight As Integer = 0
-            For k As Integer = 0 To lBlockSamples - 1
-                If sample((i * lBlockSamples + k) * 2) > lMaxLeft Then lMaxLeft = sample((i * lBlockSamples + k) * 2)
-                If sample((i * lBlockSamples + k) * 2 + 1) > lMaxRight Then lMaxRight = sample((i * lBlockSamples + k) * 2 + 1)
+            For k As Integer = i * lBlockSamples To (i + 1) * lBlockSamples - 1
+                If sample(k * 2) > lMaxLeft Then lMaxLeft = sample(k * 2)
+                If sample(k * 2 + 1) > lMaxRight Then lMaxRight = sample(k * 2 + 1)
             Next k
             ' A squared peak of at most 32767 fits in Integer, and the running sums are Long.
             lVoltageSumLeft += (lMaxLeft * lMaxLeft)
