@@ -2,7 +2,7 @@ Option Compare Text
 
 Public Class ApplicationClass
     Private iniPath As String = Util.UTIL_GetAbsolutePath(My.Settings.IniPath)
-    Private LibaryListView_Settings As New util_ListViewColumn_ReaderWriter
+    Private LibraryListView_Settings As New util_ListViewColumn_ReaderWriter
     Public Const BannerURL As String = "http://www.dalnezo.example/links/jamapp/ad-eng1.php"
     Public Shared BannerFile As String
     Public AudioSettings As New AudioSettingsClass
@@ -70,8 +70,8 @@ Public Class ApplicationClass
         'Start LibraryColumns node/section
         writer.WriteStartElement("LibraryColumns")
         'Write LibraryColumns data
-        LibaryListView_Settings.wList = frmAudioLibraryOBJ.ListView1
-        LibaryListView_Settings.SaveToFile(writer)
+        LibraryListView_Settings.wList = frmAudioLibraryOBJ.ListView1
+        LibraryListView_Settings.SaveToFile(writer)
         'End LibraryColumns node/section
         writer.WriteEndElement()
 
@@ -110,8 +110,8 @@ Public Class ApplicationClass
                             LibraryScanFolders = reader.ReadString
                         Case LCase("LibraryColumns")
                             ' The list view must be assigned before LoadFromFile, as in SaveSettings.
-                            Me.LibaryListView_Settings.wList = frmAudioLibraryOBJ.ListView1
-                            Me.LibaryListView_Settings.LoadFromFile(reader, "LibraryColumns")
+                            Me.LibraryListView_Settings.wList = frmAudioLibraryOBJ.ListView1
+                            Me.LibraryListView_Settings.LoadFromFile(reader, "LibraryColumns")
                         Case LCase("Audio.InputDevice")
                             Me.AudioSettings.RecDeviceName = reader.ReadString
                         Case LCase("Audio.OutputDevice")
