@@ -18,9 +18,9 @@ Public Class AudioLibraryClass
     Public Sub New()
         ' MyMusic is added only when its path does not start with the Documents path, because a
         ' folder under Documents is treated as covered by Documents.
-        Dim MusicPath As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
-        ScanDirs.Add(MusicPath)
-        If Left(LCase(Environment.GetFolderPath(Environment.SpecialFolder.MyMusic)), Len(MusicPath)) <> LCase(MusicPath) Then
+        Dim DocumentsPath As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
+        ScanDirs.Add(DocumentsPath)
+        If Left(LCase(Environment.GetFolderPath(Environment.SpecialFolder.MyMusic)), Len(DocumentsPath)) <> LCase(DocumentsPath) Then
             ScanDirs.Add(Environment.GetFolderPath(Environment.SpecialFolder.MyMusic))
         End If
     End Sub
