@@ -252,7 +252,7 @@ Public Class frmAudioLibrary
     ''' matches artist "The Beatles" with year 1969.
     ''' </summary>
     Sub FilterListThread()
-REstartFilter:
+RestartFilter:
         filterRestart = False
         Try
             ' What an abandoned pass added to the new search's collection is dropped.
@@ -277,7 +277,7 @@ REstartFilter:
                             ' Setting filterRestart jumps back to the top, so a pass started for
                             ' an old search string is dropped partway and run again with the new
                             ' one.
-                            If filterRestart Then GoTo REstartFilter
+                            If filterRestart Then GoTo RestartFilter
                         Next
                     End SyncLock
                     ' Adds to whatever collection filterResultsCOL holds now, which
@@ -285,7 +285,7 @@ REstartFilter:
                     If match Then filterResultsCOL.Add(tmpAudioFile)
 
             Next
-            If filterRestart Then GoTo REstartFilter
+            If filterRestart Then GoTo RestartFilter
             filterMSG.SetMessage("Finished", Util_ThreadMessage.MessageTypeEnum.MustRead)
 
         Catch ex As ThreadAbortException
