@@ -156,7 +156,7 @@ Public Class ProjectClass
         End Get
         Set(value As Integer)
             wMainLevel = value
-            BASSMain.BASS_ChannelSetAttribute(Player.BassMixHandle, 2, value / 100)
+            BASSMain.BASS_ChannelSetAttribute(Player.BassMixHandle, BASS_ATTRIB_VOL, value / 100)
         End Set
     End Property
 
@@ -436,7 +436,7 @@ Public Class ProjectClass
                 MusicFX.StreamApplyFX(vMusicMixStream)
 
                 ' The length is in bytes, which is the same unit that i counts in wStep steps.
-                vMusicLen = CInt(BASSMain.BASS_ChannelGetLength(vMusicFile, 0))
+                vMusicLen = CInt(BASSMain.BASS_ChannelGetLength(vMusicFile, BASS_POS_BYTE))
             End If
 
         End If
@@ -450,8 +450,8 @@ Public Class ProjectClass
 
         ' Levels are stored as percentages. 100 becomes 1.0 and 50 becomes 0.5, the same mapping
         ' MainLevel uses.
-        BASSMain.BASS_ChannelSetAttribute(vMusicMixStream, 2, wMusicLevel / 100)
-        BASSMain.BASS_ChannelSetAttribute(vVoiceMixStream, 2, wVoiceLevel / 100)
+        BASSMain.BASS_ChannelSetAttribute(vMusicMixStream, BASS_ATTRIB_VOL, wMusicLevel / 100)
+        BASSMain.BASS_ChannelSetAttribute(vVoiceMixStream, BASS_ATTRIB_VOL, wVoiceLevel / 100)
 
         vMainMixStream = BASSmix.BASS_Mixer_StreamCreate(44100, 2, 2228224)
 

@@ -82,7 +82,7 @@ Module Util
     Public Function UTIL_GetAudioFileLength(ByVal FilePath As String) As Double
         Dim wHandle As Integer = BASSMain.BASS_StreamCreateFileEX(0, FilePath, 0, 0, BASS_STREAM_DECODE)
         If wHandle = 0 Then Return 0
-        UTIL_GetAudioFileLength = BASSMain.BASS_ChannelBytes2Seconds(wHandle, BASSMain.BASS_ChannelGetLength(wHandle, 0))
+        UTIL_GetAudioFileLength = BASSMain.BASS_ChannelBytes2Seconds(wHandle, BASSMain.BASS_ChannelGetLength(wHandle, BASS_POS_BYTE))
         BASSMain.BASS_StreamFree(wHandle)
     End Function
 
