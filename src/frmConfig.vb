@@ -122,8 +122,8 @@ Public Class frmConfig
             If BASSMain.BASS_GetDeviceInfo(wID, wInfo) <> 0 Then
                 ' Flag 4 marks a device BASS has already initialized; BASS_Init runs only for
                 ' devices not yet started.
-                If (wInfo.flags And 4) = 0 Then
-                    BASSMain.BASS_Init(wID, App.AudioSettings.DeviceFreq, 256, 0, 0)
+                If (wInfo.flags And BASSMain.BASS_DEVICE_INIT) = 0 Then
+                    BASSMain.BASS_Init(wID, App.AudioSettings.DeviceFreq, BASSMain.BASS_DEVICE_LATENCY, 0, 0)
                 End If
             End If
             If BASSMain.BASS_SetDevice(wID) = 0 Then
@@ -157,8 +157,8 @@ Public Class frmConfig
             End If
 
             If BASSMain.BASS_GetDeviceInfo(wID, wInfo) <> 0 Then
-                If (wInfo.flags And 4) = 0 Then
-                    If BASSMain.BASS_Init(wID, App.AudioSettings.DeviceFreq, 256, 0, 0) = 0 Then
+                If (wInfo.flags And BASSMain.BASS_DEVICE_INIT) = 0 Then
+                    If BASSMain.BASS_Init(wID, App.AudioSettings.DeviceFreq, BASSMain.BASS_DEVICE_LATENCY, 0, 0) = 0 Then
                         MsgBox("Error initializing device", MsgBoxStyle.Critical)
                         Exit Sub
                     End If
