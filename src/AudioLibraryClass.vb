@@ -225,7 +225,7 @@ Public Class AudioLibraryClass
         ' The reader sizes its buffers from the header length and a two-character version, so
         ' neither constant may change length.
         FilePut(wfile, SaveFileVersion)
-        FilePut(wfile, CInt(wCol.Count))
+        FilePut(wfile, wCol.Count)
         Dim AddC As Integer = 0
         ' TrackNumber and Genre are not written, so they come back empty after a load.
         For Each item As AudioLibraryFileHolder In wCol
