@@ -28,7 +28,6 @@ Public Class frmAudioLibrary
         If e.Data.GetDataPresent(DataFormats.FileDrop) = True Then
 
             Dim MyFiles() As String
-            Dim i As Integer
 
             If ThreadEnded Then
                 'Get a list of all the files dragged in.
