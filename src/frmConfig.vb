@@ -20,15 +20,13 @@ Public Class frmConfig
         Call SetScanDirs(AudioLibrary.GetScanDirsString)
 
         Dim dInfo As BASSMain.BASS_DEVICEINFO
-        Dim wNames As String
         Dim wIndex As Integer
 
         ' Enumeration starts at BASS device 1, so list index i always stands for device i + 1;
         ' every other use of ListBox3 relies on that offset.
         wIndex = 1
         Do While BASSMain.BASS_GetDeviceInfo(wIndex, dInfo) <> 0
-            wNames = Marshal.PtrToStringAnsi(dInfo.name)
-            ListBox3.Items.Add(wNames)
+            ListBox3.Items.Add(Marshal.PtrToStringAnsi(dInfo.name))
             wIndex += 1
         Loop
 
