@@ -5,7 +5,7 @@ Module Module1
     ''' Integer.MinValue marks a saved window position or size as unset. Those values are skipped,
     ''' so the default placement is kept.
     ''' </summary>
-    Public Const NullVal As Integer = -2147483648
+    Public Const NullVal As Integer = Integer.MinValue
     Public ClosingApplicationFlag As Boolean
     Public AudioLibrary As New AudioLibraryClass
     Public App As New ApplicationClass
