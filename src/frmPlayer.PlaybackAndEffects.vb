@@ -1,5 +1,4 @@
 Imports JamApp.ProjectClass
-Imports JamApp.AudioTrackClass
 Imports AIStreamEngine
 
 Partial Public Class frmPlayer

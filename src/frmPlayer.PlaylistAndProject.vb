@@ -1,9 +1,7 @@
 Imports System.IO
 Imports System.Runtime.InteropServices
-Imports JamApp.libAudioStreamV10
 Imports System.Drawing.Drawing2D
 Imports System.Math
-Imports JamApp.RTEColor
 Imports System.Security.Cryptography
 Imports System.Net
 Imports System.ComponentModel
