@@ -274,7 +274,7 @@ Public Class StartUpForm
         Dim t As New AIStreamEngine.Form1
 
         ' Device -1 selects the default output device, at 44100 Hz.
-        BassMain.BASS_Init(-1, 44100, 256, 0, IntPtr.Zero)
+        BassMain.BASS_Init(-1, 44100, BASS_DEVICE_LATENCY, 0, IntPtr.Zero)
         t.Show()
         Try
             Crash()
