@@ -19,7 +19,7 @@ Public Class StartUpForm
 
     End Sub
 
-    Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub StartUpForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Visible = False
     End Sub
 
