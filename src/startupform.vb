@@ -129,13 +129,8 @@ Public Class StartUpForm
         ' No player yet, or a zero mixer handle, means no stream to apply effects to, so the flag is
         ' left as it was.
         If mPlayer Is Nothing OrElse mPlayer.BassMixHandle = 0 Then Return
-        If chk.Checked = True Then
-            FX.Reverb.Enabled = True
-            FX.StreamRestartFX()
-        Else
-            FX.Reverb.Enabled = False
-            FX.StreamRestartFX()
-        End If
+        FX.Reverb.Enabled = chk.Checked
+        FX.StreamRestartFX()
 
     End Sub
 
@@ -146,26 +141,16 @@ Public Class StartUpForm
     Private Sub CheckBox2_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox2.CheckedChanged
         Dim chk As CheckBox = CType(sender, CheckBox)
         If mPlayer Is Nothing OrElse mPlayer.BassMixHandle = 0 Then Return
-        If chk.Checked = True Then
-            FX.Delay.Enabled = True
-            FX.StreamRestartFX()
-        Else
-            FX.Delay.Enabled = False
-            FX.StreamRestartFX()
-        End If
+        FX.Delay.Enabled = chk.Checked
+        FX.StreamRestartFX()
 
     End Sub
 
     Private Sub CheckBox4_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox4.CheckedChanged
         Dim chk As CheckBox = CType(sender, CheckBox)
         If mPlayer Is Nothing OrElse mPlayer.BassMixHandle = 0 Then Return
-        If chk.Checked = True Then
-            FX.BassReduction.Enabled = True
-            FX.StreamRestartFX()
-        Else
-            FX.BassReduction.Enabled = False
-            FX.StreamRestartFX()
-        End If
+        FX.BassReduction.Enabled = chk.Checked
+        FX.StreamRestartFX()
 
 
     End Sub
@@ -173,13 +158,8 @@ Public Class StartUpForm
     Private Sub CheckBox5_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox5.CheckedChanged
         Dim chk As CheckBox = CType(sender, CheckBox)
         If mPlayer Is Nothing OrElse mPlayer.BassMixHandle = 0 Then Return
-        If chk.Checked = True Then
-            FX.VoiceReduction.Enabled = True
-            FX.StreamRestartFX()
-        Else
-            FX.VoiceReduction.Enabled = False
-            FX.StreamRestartFX()
-        End If
+        FX.VoiceReduction.Enabled = chk.Checked
+        FX.StreamRestartFX()
 
     End Sub
 
