@@ -19,7 +19,7 @@ Partial Public Class frmPlayer
     End Sub
     Private Sub frmPlayer_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         If _resizing Then Return
-        Dim blackPen = Pens.SlateGray
+        Dim borderPen = Pens.SlateGray
         With e.Graphics
             Dim x = 1
             Dim y = -1
@@ -40,7 +40,7 @@ Partial Public Class frmPlayer
 
             .SmoothingMode = SmoothingMode.AntiAlias
             .FillPath(topleftBrush, topleftRect_Path)
-            .DrawPath(blackPen, topleftRect_Path)
+            .DrawPath(borderPen, topleftRect_Path)
 
             With WaveformViewer1 'Add a rectangle around the waveformviewer
                 e.Graphics.DrawRectangle(Pens.SlateBlue, .Left - 1, .Top - 1, .Width + 1, .Height + 1)
