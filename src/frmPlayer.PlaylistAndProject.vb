@@ -472,9 +472,8 @@ Partial Public Class frmPlayer
     Private Sub trkStem_Scroll(sender As Object, e As EventArgs) Handles trkInstVoice.Scroll, trkInstOther.Scroll, trkInstDrums.Scroll, trkInstBass.Scroll
         Dim trk = CType(sender, TrackBar)
         Dim trkIndex As Integer = trk.Tag
-        Dim tVal = trk.Value / trk.Maximum
         If Project IsNot Nothing Then
-            Project.StemLevel(trkIndex) = tVal
+            Project.StemLevel(trkIndex) = trk.Value / trk.Maximum
             Dim Total As Double = 0
             For i = 0 To 3
                 Total += Project.StemLevel(i)
@@ -531,8 +530,7 @@ Partial Public Class frmPlayer
 #End Region
     Public Sub LoadFilesFromFolder(ByVal folderPath As String)
         folderPath = UTIL_GetAbsolutePath(folderPath)
-        Dim filesInDir = Directory.GetFiles(folderPath)
-        AddToList(filesInDir, False)
+        AddToList(Directory.GetFiles(folderPath), False)
     End Sub
     Private Function SaveProject_Continue() As Boolean
         If Project Is Nothing Then
