@@ -577,16 +577,15 @@ Partial Public Class frmPlayer
         Return True
     End Function
     Public Sub LoadCreateDefaultProject(ByVal AudioFilePath As String)
-        Dim AudioFilename = AudioFilePath
-        If File.Exists(AudioFilename) = False Then
-            MsgBox("File not found: " & vbCrLf & AudioFilename, MsgBoxStyle.Exclamation)
+        If File.Exists(AudioFilePath) = False Then
+            MsgBox("File not found: " & vbCrLf & AudioFilePath, MsgBoxStyle.Exclamation)
             Exit Sub
         End If
 
         If Project IsNot Nothing Then Throw New Exception("Calling with an open project")
 
-        If AudioLibrary.AudioFilesList.Contains(AudioFilename) Then
-            Dim itm = DirectCast(AudioLibrary.AudioFilesList.Item(AudioFilename), AudioLibraryFileHolder)
+        If AudioLibrary.AudioFilesList.Contains(AudioFilePath) Then
+            Dim itm = DirectCast(AudioLibrary.AudioFilesList.Item(AudioFilePath), AudioLibraryFileHolder)
             'Load existing project:
             If itm.DefaultProjectName <> "" Then
                 If Dir(UTIL_GetAbsolutePath(My.Settings.DefaultProjectPath) & "\" & itm.DefaultProjectName) <> "" Then
@@ -599,7 +598,7 @@ Partial Public Class frmPlayer
             Dim newItm As AudioLibraryFileHolder
             Dim tag As TagReaderClass
             Try
-                tag = New TagReaderClass(AudioFilename)
+                tag = New TagReaderClass(AudioFilePath)
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Critical)
                 Exit Sub
@@ -614,7 +613,7 @@ Partial Public Class frmPlayer
         'Load new project with audio file:
 
         Try
-            Project.MusicFile = AudioFilename 'Start loading project
+            Project.MusicFile = AudioFilePath 'Start loading project
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
             Exit Sub
