@@ -426,17 +426,17 @@ Partial Public Class frmPlayer
         ClientRec.Width = PrevFormRect.Width + 20
         ClientRec.Height = PrevFormRect.Height + 20
 
-        Dim ClientRec2 = frmAudioLibraryOBJ.ClientRectangle
-        ClientRec2.Location = frmAudioLibraryOBJ.Location
+        Dim LibraryRec = frmAudioLibraryOBJ.ClientRectangle
+        LibraryRec.Location = frmAudioLibraryOBJ.Location
 
-        If ClientRec.IntersectsWith(ClientRec2) Then
+        If ClientRec.IntersectsWith(LibraryRec) Then
             Dim formloc = PrevFormRect.Location
             Dim locthis = Me.Location
             Dim locLib = frmAudioLibraryOBJ.Location
             Dim XDiff = formloc.X - locthis.X
-            Dim reLocY = formloc.Y - locthis.Y
+            Dim YDiff = formloc.Y - locthis.Y
             locLib.X = locLib.X - XDiff
-            locLib.Y = locLib.Y - reLocY
+            locLib.Y = locLib.Y - YDiff
             frmAudioLibraryOBJ.Location = locLib
 
         End If
