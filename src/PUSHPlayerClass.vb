@@ -271,7 +271,7 @@ Public Class PUSHPlayerClass
         End If
         'Create file instance
         Dim fstream As New BassFileStream(filepath)
-        Dim filelenght = fstream.GetStreamLength
+        Dim fileLength = fstream.GetStreamLength
 
         'Create ml processing stream
         Dim mlStream As New TensorFlowModelStream
@@ -290,7 +290,7 @@ Public Class PUSHPlayerClass
         _mlStream = mlStream
 
         'Create the BASS integration stream (decode, float samples).
-        Dim separatorStream As New StemSeparationStream_v1(downMixStream, &H200100, CInt(filelenght.SamplePos))
+        Dim separatorStream As New StemSeparationStream_v1(downMixStream, &H200100, CInt(fileLength.SamplePos))
         Return separatorStream
     End Function
 

@@ -201,7 +201,7 @@ Public Class VoiceFileClass
         Dim pos As Integer = 0
         Dim dataBlock As IntPtr = Marshal.AllocHGlobal(Buffersize + dB_Difference_For_Mono)
         Dim NumberOfShorts As Integer = Buffersize / 2
-        Dim targetArrrayFloat As Int16() = New Int16(NumberOfShorts) {}
+        Dim targetArrayInt16 As Int16() = New Int16(NumberOfShorts) {}
         Dim available As Integer
 
         StreamLength = BASSMain.BASS_ChannelGetLength(wStream, 0)
@@ -212,7 +212,7 @@ Public Class VoiceFileClass
 
             BASSMain.BASS_ChannelGetData(wStream, dataBlock, Buffersize)
 
-            Marshal.Copy(dataBlock, targetArrrayFloat, 0, NumberOfShorts)
+            Marshal.Copy(dataBlock, targetArrayInt16, 0, NumberOfShorts)
 
 
             maxValleft = 0
@@ -222,9 +222,9 @@ Public Class VoiceFileClass
             ' odd indices the right channel (1). Each block of 10000 shorts holds 5000 frames.
             For i = 0 To NumberOfShorts - 1 Step 2
 
-                UnSignSample = Math.Abs(CInt(targetArrrayFloat(i)))
+                UnSignSample = Math.Abs(CInt(targetArrayInt16(i)))
                 If UnSignSample > maxValleft Then maxValleft = UnSignSample
-                UnSignSample = Math.Abs(CInt(targetArrrayFloat(i + 1)))
+                UnSignSample = Math.Abs(CInt(targetArrayInt16(i + 1)))
                 If UnSignSample > maxValRight Then maxValRight = UnSignSample
 
             Next
