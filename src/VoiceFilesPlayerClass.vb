@@ -117,20 +117,20 @@ Public Class VoiceFilesPlayerClass
                     BASS_ChannelGetData(SortedVFList(n).StreamHandle, bufPtr, 100000)
                     n += 1
                 Next
-                Dim leng As Integer
+                Dim swapped As Integer
                 ' Bubble sort by StartTime. Swapping only on strictly greater keeps files with
                 ' equal start times in collection order.
                 Do
-                    leng = 0
+                    swapped = 0
                     For n = 0 To SortedVFList.Length - 2
                         If SortedVFList(n).VoiceFileOBJ.StartTime > SortedVFList(n + 1).VoiceFileOBJ.StartTime Then
                             tmp = SortedVFList(n)
                             SortedVFList(n) = SortedVFList(n + 1)
                             SortedVFList(n + 1) = tmp
-                            leng = 1
+                            swapped = 1
                         End If
                     Next
-                Loop While leng = 1
+                Loop While swapped = 1
                 NextVoiceFileI = 0
             Else
                 NextVoiceFileI = -1
