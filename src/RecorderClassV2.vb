@@ -115,7 +115,7 @@ Public Class RecorderClassV2
                     'so we know has started and we can calculate accurately the latency
                     BASSMain.BASS_RecordSetDevice(DeviceN)
 
-                    Dim SilenceBuffer As Integer
+                    Dim BytesAvailable As Integer
                     Dim tiempo0 As Double, tiempoDif As Double
 
 
@@ -123,9 +123,9 @@ Public Class RecorderClassV2
                     ' A length of 0 asks BASS how many bytes are waiting. There is no timeout, so
                     ' this returns only once the first data has arrived.
                     Do
-                        SilenceBuffer = BASSMain.BASS_ChannelGetData(recHandle, IntPtr.Zero, 0)
+                        BytesAvailable = BASSMain.BASS_ChannelGetData(recHandle, IntPtr.Zero, 0)
 
-                    Loop Until SilenceBuffer <> 0
+                    Loop Until BytesAvailable <> 0
                     tiempoDif = DateAndTime.Timer - tiempo0
 
                     tiempoDif = Util.UTIL_FixValue(tiempoDif, 0, 1000)
@@ -199,7 +199,7 @@ Public Class RecorderClassV2
 
     End Sub
     Private Sub RecorderThread()
-        Dim SilenceBuffer As Integer
+        Dim BytesAvailable As Integer
         Dim discard As Boolean = True
         RecorderThreadCOUNTER = 0
         ' A count under 12 skips the discard phase entirely.
@@ -212,12 +212,12 @@ Public Class RecorderClassV2
 
 
 
-                SilenceBuffer = BASSMain.BASS_ChannelGetData(recHandle, IntPtr.Zero, 0)
+                BytesAvailable = BASSMain.BASS_ChannelGetData(recHandle, IntPtr.Zero, 0)
                 If discard = True Then
 
                     ' The amount waiting must be strictly greater than BytesToDiscard. Only then
                     ' are exactly BytesToDiscard bytes taken, and the rest stays for the encoder.
-                    If SilenceBuffer > BytesToDiscard Then
+                    If BytesAvailable > BytesToDiscard Then
                         'ok we've got all silence bytes
                         '->  Done with silence -so skip the silence bytes forever..
                         discard = False
@@ -230,9 +230,9 @@ Public Class RecorderClassV2
 
                     ' Data is taken only in batches above BufferSize (20000 bytes). Smaller
                     ' amounts wait for a later pass of this loop, which has no sleep.
-                    If SilenceBuffer > BufferSize Then
+                    If BytesAvailable > BufferSize Then
                         Dim currentNewBufferSize As Integer
-                        currentNewBufferSize = SilenceBuffer
+                        currentNewBufferSize = BytesAvailable
 
                         ' This needs strictly less than the free space. With 990,000 of 1,000,000
                         ' bytes used, a 25,000-byte batch goes to a new buffer.
@@ -276,14 +276,14 @@ Public Class RecorderClassV2
                 ' SyncLock below and what's left is not all queued.
                 Threading.Thread.ResetAbort()
                 'encode whats left
-                SilenceBuffer = BASSMain.BASS_ChannelGetData(recHandle, IntPtr.Zero, 0)
+                BytesAvailable = BASSMain.BASS_ChannelGetData(recHandle, IntPtr.Zero, 0)
                 SyncLock threadLock
                     EncBuffersCol.Add(EncBuffer, Str(EncBuffer.ID))
                 End SyncLock
-                If SilenceBuffer > 0 Then
-                    EncBuffer = New RecorderBuffer_Class(SilenceBuffer + 1000)
-                    BASSMain.BASS_ChannelGetData(recHandle, EncBuffer.WriteAddress, SilenceBuffer)
-                    EncBuffer.IncrementBytesWritten(SilenceBuffer)
+                If BytesAvailable > 0 Then
+                    EncBuffer = New RecorderBuffer_Class(BytesAvailable + 1000)
+                    BASSMain.BASS_ChannelGetData(recHandle, EncBuffer.WriteAddress, BytesAvailable)
+                    EncBuffer.IncrementBytesWritten(BytesAvailable)
                     SyncLock threadLock
                         EncBuffersCol.Add(EncBuffer, Str(EncBuffer.ID))
                     End SyncLock
