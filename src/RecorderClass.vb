@@ -66,13 +66,13 @@ Public Class RecorderClass
 
         If (BASSMain.BASS_RecordInit(DeviceN) = 0) Then
             Select Case BASSMain.BASS_ErrorGetCode
-                Case 3 'BASS_ERROR_DRIVER
+                Case BASS_ERROR_DRIVER
                     InitError = "There is no available device driver."
-                Case 14 'BASS_ERROR_ALREADY
+                Case BASS_ERROR_ALREADY
                     InitError = "The device has already been initialized. Call BASS_RecordFree first."
-                Case 23 'BASS_ERROR_DEVICE
+                Case BASS_ERROR_DEVICE
                     InitError = "The device number specified is invalid."
-                Case 39 'BASS_ERROR_DX
+                Case BASS_ERROR_DX
                     InitError = "A sufficient version of DirectX is not installed."
             End Select
             Return False
@@ -102,17 +102,17 @@ Public Class RecorderClass
         recHandle = BASSMain.BASS_RecordStart(Freq, Channels, 0, Nothing, Nothing)
         If (recHandle = 0) Then
             Select Case (BASSMain.BASS_ErrorGetCode)
-                Case 14 'BASS_ERROR_ALREADY
+                Case BASS_ERROR_ALREADY
                     InitError = "BASS_ERROR_ALREADY: Recording is already in progress."
-                Case 6 'BASS_ERROR_FORMAT
+                Case BASS_ERROR_FORMAT
                     InitError = "BASS_ERROR_FORMAT: The specified format is not supported. " + Chr(13) + Chr(10) + CStr(Freq) + " Hz 16 bits"
-                Case 1 'BASS_ERROR_MEM
+                Case BASS_ERROR_MEM
                     InitError = " BASS_ERROR_MEM: There is insufficent memory."
-                Case 8 'BASS_ERROR_INIT
+                Case BASS_ERROR_INIT
                     InitError = "BASS_ERROR_INIT: BASS_RecordInit has not been successfully called."
-                Case 37 'BASS_ERROR_NOTAVAIL
+                Case BASS_ERROR_NOTAVAIL
                     InitError = "BASS_ERROR_NOTAVAIL: The recording device is not available. " + Chr(13) + Chr(10) + "Another application may already be recording with it, or it could be a half-duplex device and is currently being used for playback."
-                Case -1 'BASS_ERROR_UNKNOWN
+                Case BASS_ERROR_UNKNOWN
                     InitError = "BASS_ERROR_UNKNOWN"
             End Select
             BASSMain.BASS_RecordFree()
