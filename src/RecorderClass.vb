@@ -91,7 +91,7 @@ Public Class RecorderClass
         BASSMain.BASS_GetInfo(wInfo)
 
         'Get the current BASS mixer buffer size
-        Dim BASSMixerBuffersize = BASSMain.BASS_GetConfig(0)
+        Dim BASSMixerBuffersize = BASSMain.BASS_GetConfig(BASSMain.BASS_CONFIG_BUFFER)
         BytesToDiscard = (wInfo.latency + BASSMixerBuffersize) * 44.1 * Channels * 2
         ' This converts latency in milliseconds to bytes at Freq / 1000 samples per ms and 2 bytes
         ' per sample. For example, 20 ms at 44100 Hz in stereo gives 20 × 44.1 × 2 × 2 = 3528 bytes.

@@ -102,7 +102,7 @@ Public Class RecorderClassV2
                 Dim INF As BASSMain.BASS_INFO
                 Dim playbackBufferLatency As Integer
                 BASSMain.BASS_GetInfo(INF)
-                playbackBufferLatency = BASSMain.BASS_GetConfig(0)
+                playbackBufferLatency = BASSMain.BASS_GetConfig(BASSMain.BASS_CONFIG_BUFFER)
                 BytesToDiscard = (INF.latency + playbackBufferLatency) * 44.1 * Channels * 2
 
                 ' Only this assignment is kept, so latency counts once. Worked number: latency 20,
