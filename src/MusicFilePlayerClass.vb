@@ -40,13 +40,13 @@ Public Class MusicFilePlayerClass
     Public Property Level As Integer
         Get
             Dim v As Single
-            BASSMain.BASS_ChannelGetAttribute(BassMixHandle, 2, v)
+            BASSMain.BASS_ChannelGetAttribute(BassMixHandle, BASSMain.BASS_ATTRIB_VOL, v)
             ' Mixer volume 0.75 reads as 75.
             Return CInt(v * 100)
         End Get
         Set(value As Integer)
             ' Division is floating point, so 50 becomes 0.5.
-            BASSMain.BASS_ChannelSetAttribute(BassMixHandle, 2, CSng(value / 100))
+            BASSMain.BASS_ChannelSetAttribute(BassMixHandle, BASSMain.BASS_ATTRIB_VOL, CSng(value / 100))
         End Set
     End Property
 

@@ -321,7 +321,7 @@ Public Class PUSHPlayerClass
         Set(value As Integer)
             wVoiceLevel = value
             'Volume attribute
-            BASSMain.BASS_ChannelSetAttribute(BassMixVoice, 2, wVoiceLevel / 100)
+            BASSMain.BASS_ChannelSetAttribute(BassMixVoice, BASSMain.BASS_ATTRIB_VOL, wVoiceLevel / 100)
         End Set
 
     End Property
@@ -337,7 +337,7 @@ Public Class PUSHPlayerClass
         Set(value As Integer)
             wMusicLevel = value
             'Volume attribute
-            BASSMain.BASS_ChannelSetAttribute(BassMixMusic, 2, wMusicLevel / 100)
+            BASSMain.BASS_ChannelSetAttribute(BassMixMusic, BASSMain.BASS_ATTRIB_VOL, wMusicLevel / 100)
         End Set
     End Property
 
@@ -538,7 +538,7 @@ PushData:
         Dim Level As Single
 
         ' The output volume of the source player is carried over to the new global mixer.
-        BASSMain.BASS_ChannelGetAttribute(SrcObj.BassMixHandle, 2, Level)
+        BASSMain.BASS_ChannelGetAttribute(SrcObj.BassMixHandle, BASSMain.BASS_ATTRIB_VOL, Level)
 
         BassMixMusic = BASSmix.BASS_Mixer_StreamCreate(44100, 2, &H220000)
         BassMixVoice = BASSmix.BASS_Mixer_StreamCreate(44100, 2, &H220000)
@@ -547,7 +547,7 @@ PushData:
 
         BassMixGlobal = BASSmix.BASS_Mixer_StreamCreate(44100, 2, &H20000)
         BASSMain.BASS_ChannelStop(BassMixGlobal)
-        BASSMain.BASS_ChannelSetAttribute(BassMixGlobal, 2, Level)
+        BASSMain.BASS_ChannelSetAttribute(BassMixGlobal, BASSMain.BASS_ATTRIB_VOL, Level)
 
         BASSmix.BASS_Mixer_StreamAddChannel(OutMixMusic, BassMixMusic, 0)
         BASSmix.BASS_Mixer_StreamAddChannel(OutMixVoice, BassMixVoice, 0)
