@@ -99,8 +99,8 @@ Public Class MusicFilePlayerClass
                 ' Wraps the source in a tempo stream and replaces wStream, so Pitch, Tempo, Seek
                 ' and Play act on the tempo stream. This must happen before it is added to the
                 ' mixer.
-                wStream = BASS_FX.BASS_FX_TempoCreate(wStream, 2097152)
-                BassMixHandle = BASSmix.BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, 2097152)
+                wStream = BASS_FX.BASS_FX_TempoCreate(wStream, BASSMain.BASS_STREAM_DECODE)
+                BassMixHandle = BASSmix.BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, BASSMain.BASS_STREAM_DECODE)
                 BASSmix.BASS_Mixer_StreamAddChannel(BassMixHandle, wStream, 0)
             End If
         End If

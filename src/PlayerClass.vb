@@ -158,10 +158,10 @@ Public Class PlayerClass
         ' This is the master mixer. Only this stream is played, and the submixers feed into it.
         BassMixHandle = BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, 0) ' mono (1 Stream) oder stereo (2 Streams)
 
-        ' The value &H200000 is BASS_STREAM_DECODE. These submixers produce data only when the
-        ' master mixer pulls them, so they cannot be played on their own.
-        wMusicHandle = BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, &H200000)
-        wVoiceHandle = BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, &H200000)
+        ' These submixers produce data only when the master mixer pulls them, so they cannot be
+        ' played on their own.
+        wMusicHandle = BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, BASS_STREAM_DECODE)
+        wVoiceHandle = BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, BASS_STREAM_DECODE)
 
         wMusicFilePlayer = New MusicFilePlayerClass(MusicFilePath)
         VoiceFilesPlayer = New VoiceFilesPlayerClass(VoiceFilesList)

@@ -176,7 +176,7 @@ Public Class VoiceFileClass
         Dim wstreamlength As Integer
         ' The file is opened only to measure it. If opening fails, Length stays 0 and TreatAsMono
         ' stays False.
-        tmpHandle = BASSMain.BASS_StreamCreateFileEX(0, wFilename, 0, 0L, &H200000 Or &H20000)
+        tmpHandle = BASSMain.BASS_StreamCreateFileEX(0, wFilename, 0, 0L, BASSMain.BASS_STREAM_DECODE Or &H20000)
         If tmpHandle = 0 Then Exit Sub
 
         wstreamlength = BASSMain.BASS_ChannelGetLength(tmpHandle, 0)
@@ -356,7 +356,7 @@ Public Class VoiceFilePUSHPlayer
         For Each VFOBJ In VFColl
             newstream = New VoiceFileStream_Class
             newstream.vf = VFOBJ
-            newstream.StreamHandle = BASSMain.BASS_StreamCreateFileEX(0, VFOBJ.Filename, 0, 0L, &H200000 Or &H20000)
+            newstream.StreamHandle = BASSMain.BASS_StreamCreateFileEX(0, VFOBJ.Filename, 0, 0L, BASSMain.BASS_STREAM_DECODE Or &H20000)
 
 
             If VFOBJ.TreatAsMono Then
@@ -530,7 +530,7 @@ Public Class VoiceFilePUSHPlayer
 
         ' A push stream at 44100 Hz with 2 channels. It only plays what BASS_StreamPutData hands
         ' it.
-        outStreamHandle = BASSMain.BASS_StreamCreate(44100, 2, &H200000, -1, 0)
+        outStreamHandle = BASSMain.BASS_StreamCreate(44100, 2, BASSMain.BASS_STREAM_DECODE, -1, 0)
 
     End Sub
 
