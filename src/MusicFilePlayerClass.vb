@@ -51,7 +51,7 @@ Public Class MusicFilePlayerClass
     End Property
 
     Public Sub Seek(TimePos As Double)
-        BASSMain.BASS_ChannelSetPosition(wStream, BASSMain.BASS_ChannelSeconds2Bytes(wStream, TimePos), 0)
+        BASSMain.BASS_ChannelSetPosition(wStream, BASSMain.BASS_ChannelSeconds2Bytes(wStream, TimePos), BASSMain.BASS_POS_BYTE)
     End Sub
 
     Public Sub [Stop]()

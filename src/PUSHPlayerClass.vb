@@ -382,7 +382,7 @@ Public Class PUSHPlayerClass
         'Calc bypte position
         Dim BytePos As Long = BASSMain.BASS_ChannelSeconds2Bytes(musicHandle, TimePos)
 
-        BASSMain.BASS_ChannelSetPosition(musicHandle, BytePos, 0)
+        BASSMain.BASS_ChannelSetPosition(musicHandle, BytePos, BASSMain.BASS_POS_BYTE)
 
         If (PlayVoiceFiles = True) Then
             vfPlayer.Seek(TimePos)
@@ -466,11 +466,11 @@ Public Class PUSHPlayerClass
         Dim CurPosSec As Double
 
         'Byte position
-        CurPosByte = BASSMain.BASS_ChannelGetPosition(musicHandle, 0)
+        CurPosByte = BASSMain.BASS_ChannelGetPosition(musicHandle, BASSMain.BASS_POS_BYTE)
         ' A negative position is treated as the end of the stream, so the time then reads as the
         ' full length.
         If (CurPosByte < 0) Then
-            CurPosByte = BASSMain.BASS_ChannelGetLength(musicHandle, 0)
+            CurPosByte = BASSMain.BASS_ChannelGetLength(musicHandle, BASSMain.BASS_POS_BYTE)
         End If
 
         CurPosSec = BASSMain.BASS_ChannelBytes2Seconds(musicHandle, CurPosByte)

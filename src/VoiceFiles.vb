@@ -179,7 +179,7 @@ Public Class VoiceFileClass
         tmpHandle = BASSMain.BASS_StreamCreateFileEX(0, wFilename, 0, 0L, BASSMain.BASS_STREAM_DECODE Or &H20000)
         If tmpHandle = 0 Then Exit Sub
 
-        wstreamlength = BASSMain.BASS_ChannelGetLength(tmpHandle, 0)
+        wstreamlength = BASSMain.BASS_ChannelGetLength(tmpHandle, BASSMain.BASS_POS_BYTE)
         ' -1 means the length is unavailable, and Length then stays 0.
         If wstreamlength <> -1 Then
             Length = BASSMain.BASS_ChannelBytes2Seconds(tmpHandle, wstreamlength)
@@ -204,7 +204,7 @@ Public Class VoiceFileClass
         Dim targetArrayInt16 As Int16() = New Int16(NumberOfShorts) {}
         Dim available As Integer
 
-        StreamLength = BASSMain.BASS_ChannelGetLength(wStream, 0)
+        StreamLength = BASSMain.BASS_ChannelGetLength(wStream, BASSMain.BASS_POS_BYTE)
         available = StreamLength - pos
         ' Blocks are analysed only while more than 20000 bytes remain, so a shorter clip leaves
         ' frameCounter at 0 and is never treated as mono.
@@ -240,7 +240,7 @@ Public Class VoiceFileClass
             ' analysed is followed by one that is skipped.
             pos += Buffersize * 2
 
-            BASSMain.BASS_ChannelSetPosition(wStream, pos, 0)
+            BASSMain.BASS_ChannelSetPosition(wStream, pos, BASSMain.BASS_POS_BYTE)
 
             available = StreamLength - pos
         Loop
@@ -401,8 +401,8 @@ Public Class VoiceFilePUSHPlayer
         If curStreamHandle <> 0 Then
             'Es gibt ein Stream für diese Zeit
             'Zeitdifferenz adjustieren
-            If Math.Abs(BASSMain.BASS_ChannelGetPosition(curStreamHandle, 0) - StreamBytePos) > 10 Then
-                BASSMain.BASS_ChannelSetPosition(curStreamHandle, StreamBytePos, 0)
+            If Math.Abs(BASSMain.BASS_ChannelGetPosition(curStreamHandle, BASSMain.BASS_POS_BYTE) - StreamBytePos) > 10 Then
+                BASSMain.BASS_ChannelSetPosition(curStreamHandle, StreamBytePos, BASSMain.BASS_POS_BYTE)
             End If
             ' This is clamped to 0..MaxBytes so one call never uses more than what remains of the
             ' caller's budget.
@@ -568,7 +568,7 @@ Public Class VoiceFilePUSHPlayer
                 streamBytePos = CInt(BASSMain.BASS_ChannelSeconds2Bytes(curStreamOBJ.StreamHandle, curTime - curStreamOBJ.vf.StartTime))
                 ' A clip whose stream has no bytes left at this offset is skipped, even if its
                 ' stored Length still covers the time.
-                If BASSMain.BASS_ChannelGetLength(curStreamOBJ.StreamHandle, 0) - streamBytePos > 0 Then
+                If BASSMain.BASS_ChannelGetLength(curStreamOBJ.StreamHandle, BASSMain.BASS_POS_BYTE) - streamBytePos > 0 Then
                     If retStreamOBJ Is Nothing Then
                         retStreamOBJ = curStreamOBJ
                     ElseIf curStreamOBJ.vf.Priority > retStreamOBJ.vf.Priority Then
@@ -590,7 +590,7 @@ Public Class VoiceFilePUSHPlayer
     End Function
 
     Private Function util_DataAvailable(ByVal wStream As Integer) As Integer
-        util_DataAvailable = CInt(BASSMain.BASS_ChannelGetLength(wStream, 0) - BASSMain.BASS_ChannelGetPosition(wStream, 0))
+        util_DataAvailable = CInt(BASSMain.BASS_ChannelGetLength(wStream, BASSMain.BASS_POS_BYTE) - BASSMain.BASS_ChannelGetPosition(wStream, BASSMain.BASS_POS_BYTE))
     End Function
 
     Private Function util_FixByteNumber(ByVal byteNumber As Integer) As Integer
