@@ -482,7 +482,6 @@ Public Class VoiceFilePUSHPlayer
     End Function
 
     Public Function GetUsedFilesList() As Collection
-        Dim totalWrittenBytes As Integer = Me.BufferSize
         Dim curWrittenBytes As Integer
         Dim wBytePos As Integer = 0
         Dim usedStream As String
