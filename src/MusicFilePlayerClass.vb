@@ -108,7 +108,6 @@ Public Class MusicFilePlayerClass
     End Sub
 
     Private Function _createMLStream(filepath As String) As AIStreamEngine.BassExtensions.StemSeparationStream_v1
-        Dim mlStream As AIStreamEngine.BassExtensions.StemSeparationStream_v1
         If OPTIONS_USE_ML = False Then Return Nothing
 
         ' A missing model or file returns Nothing, and the constructor then opens the file
@@ -128,7 +127,6 @@ Public Class MusicFilePlayerClass
         _downMixStream = mixStream
 
         ' CInt throws OverflowException if the sample length exceeds Integer.MaxValue.
-        mlStream = New AIStreamEngine.BassExtensions.StemSeparationStream_v1(mixStream, 2097408, CInt(audioLength.SamplePos))
-        Return mlStream
+        Return New AIStreamEngine.BassExtensions.StemSeparationStream_v1(mixStream, 2097408, CInt(audioLength.SamplePos))
     End Function
 End Class

@@ -290,8 +290,7 @@ Public Class PUSHPlayerClass
         _mlStream = mlStream
 
         'Create the BASS integration stream (decode, float samples).
-        Dim separatorStream As New StemSeparationStream_v1(downMixStream, &H200100, CInt(fileLength.SamplePos))
-        Return separatorStream
+        Return New StemSeparationStream_v1(downMixStream, &H200100, CInt(fileLength.SamplePos))
     End Function
 
     ''' <summary>
@@ -463,7 +462,6 @@ Public Class PUSHPlayerClass
 
     Public Function GetCurTime() As Double
         Dim CurPosByte As Long
-        Dim CurPosSec As Double
 
         'Byte position
         CurPosByte = BASSMain.BASS_ChannelGetPosition(musicHandle, BASSMain.BASS_POS_BYTE)
@@ -473,8 +471,7 @@ Public Class PUSHPlayerClass
             CurPosByte = BASSMain.BASS_ChannelGetLength(musicHandle, BASSMain.BASS_POS_BYTE)
         End If
 
-        CurPosSec = BASSMain.BASS_ChannelBytes2Seconds(musicHandle, CurPosByte)
-        GetCurTime = CurPosSec
+        GetCurTime = BASSMain.BASS_ChannelBytes2Seconds(musicHandle, CurPosByte)
 
     End Function
     ''' <summary>

@@ -97,8 +97,7 @@ Public Class PlayerClass
         End Set
     End Property
     Public Function GetCurTime() As Double
-        Dim c = wClock.GetTime()
-        Return c
+        Return wClock.GetTime()
     End Function
 
     ''' <summary>

@@ -107,9 +107,7 @@ Public Class VoiceFilesPlayerClass
                     SortedVFList(n).VoiceFileOBJ = VoiceFileOBJ
                     SortedVFList(n).StreamHandle = BASS_StreamCreateFileEX(0, VoiceFileOBJ.Filename, 0, 0, &H220000)
                     If VoiceFileOBJ.TreatAsMono Then
-                        Dim MonoChannel As Integer
-                        MonoChannel = VoiceFileOBJ.MonoChannel
-                        BASS_ChannelSetDSP(SortedVFList(n).StreamHandle, gfDLLHeader_managed.MakeMonoDSP_memaddress, CType(MonoChannel, IntPtr), 0)
+                        BASS_ChannelSetDSP(SortedVFList(n).StreamHandle, gfDLLHeader_managed.MakeMonoDSP_memaddress, CType(VoiceFileOBJ.MonoChannel, IntPtr), 0)
                     End If
                     BASS_Mixer_StreamAddChannel(BassMixHandle, SortedVFList(n).StreamHandle, 0)
                     BASS_ChannelPlay(SortedVFList(n).StreamHandle, False)
