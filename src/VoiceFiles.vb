@@ -233,8 +233,8 @@ Public Class VoiceFileClass
             frameCounter += 1
             ' Each block's peak is squared for an RMS over all blocks. The largest peak, 32768,
             ' squares to 1073741824, which still fits in an Int32.
-            SumL += CInt(maxValleft) * CInt(maxValleft)
-            SumR += CInt(maxValRight) * CInt(maxValRight)
+            SumL += maxValleft * maxValleft
+            SumR += maxValRight * maxValRight
 
             ' The position advances by twice the block just read, so each 20000-byte block
             ' analysed is followed by one that is skipped.
