@@ -251,7 +251,7 @@ Public Class RecorderClassV2
                             'ADD THIS BUFFER TO THE COLECTION
                             SyncLock threadLock
                                 ' The key is Str(ID), which has a leading space for non-negative
-                                ' numbers. Removal at 293 must build the key the same way.
+                                ' numbers. EncoderThreadPROC removes it by a key built the same way.
                                 EncBuffersCol.Add(EncBuffer, Str(EncBuffer.ID))
                             End SyncLock
                             'CREATE A NEW ONE
