@@ -199,7 +199,7 @@ Public Class VoiceFileClass
         Dim SumL As Double = 0.0#
         Dim SumR As Double = 0.0#
         Dim pos As Integer = 0
-        Dim dataBlock As IntPtr = Marshal.AllocHGlobal(Buffersize + dB_Difference_For_Mono)
+        Dim dataBlock As IntPtr = Marshal.AllocHGlobal(Buffersize + 10)
         Dim NumberOfShorts As Integer = Buffersize / 2
         Dim targetArrayInt16 As Int16() = New Int16(NumberOfShorts) {}
         Dim available As Integer
