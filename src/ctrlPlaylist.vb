@@ -673,7 +673,7 @@ Public Class ctrlPlaylist
     Private Sub utilMoveSelectedItems(ByVal Dif As Integer)
 
         'moves as many times as difference in value and if any items reach top or bottom dont keep going
-        Dim IndrementValue As Integer = Dif / Math.Abs(Dif)
+        Dim IncrementValue As Integer = Dif / Math.Abs(Dif)
         ' One row per pass. Moving up, the scan runs top-down and swaps each selected item with
         ' the one above it, so a block of adjacent selected items moves together and no item moves
         ' twice in one pass. Moving down scans bottom-up for the same reason.
@@ -683,7 +683,7 @@ Public Class ctrlPlaylist
             Dim iStep As Integer = 1
             ' Once any selected item reaches the top (or the bottom), all remaining passes stop,
             ' so the selected items keep their spacing.
-            If IndrementValue = -1 Then
+            If IncrementValue = -1 Then
                 'start from top, not the bottom
                 If files(0).Selected = True Then
                     'dont drop below zero
@@ -699,8 +699,8 @@ Public Class ctrlPlaylist
             End If
             For i2 As Integer = FromVal To ToVal Step iStep
                 If files(i2).Selected = True Then
-                    Dim SwapVar As MusicFileItem = files(i2 + IndrementValue)
-                    files(i2 + IndrementValue) = files(i2)
+                    Dim SwapVar As MusicFileItem = files(i2 + IncrementValue)
+                    files(i2 + IncrementValue) = files(i2)
                     files(i2) = SwapVar
                 End If
             Next
