@@ -1041,16 +1041,16 @@ Public Class ctrlPlaylist
         End Try
 
         'read metadata later hold until file found then is added directly
-        Dim IsM3UFile As Boolean = False
+        Dim IsPLSFile As Boolean = False
         Dim LastFileNumber As Integer = -1
         Dim ReadItem As New MusicFileItem 'if metadata has been read but not yet written, this item is saved however
         For Each FileHeaderLine As String In filelist
             FileHeaderLine = Trim(FileHeaderLine)
             If FileHeaderLine = "" Then Continue For
-            If IsM3UFile = False Then
+            If IsPLSFile = False Then
                 ' Entries count only after a "[playlist]" line. Lines before it are ignored.
-                If IsM3UFile = False AndAlso FileHeaderLine = "[playlist]" Then
-                    IsM3UFile = True
+                If IsPLSFile = False AndAlso FileHeaderLine = "[playlist]" Then
+                    IsPLSFile = True
                 End If
             Else
                 'return 2 part list of file info:action*number
@@ -1122,7 +1122,7 @@ Public Class ctrlPlaylist
             End If
         Next
 
-        If IsM3UFile = False Then
+        If IsPLSFile = False Then
             Return False
         Else
             'finished loading, check that titles are assigned
