@@ -836,19 +836,11 @@ Public Class ctrlPlaylist
 
     Public Function IsCtrlKeyPressed() As Boolean
         ' The high bit is set while the key is down at the time of the call.
-        If (GetAsyncKeyState(VK_CONTROL) And &H8000) <> 0 Then
-            Return True
-        Else
-            Return False
-        End If
+        Return (GetAsyncKeyState(VK_CONTROL) And &H8000) <> 0
     End Function
 
     Public Function IsShiftKeyPressed() As Boolean
-        If (GetAsyncKeyState(VK_SHIFT) And &H8000) <> 0 Then
-            Return True
-        Else
-            Return False
-        End If
+        Return (GetAsyncKeyState(VK_SHIFT) And &H8000) <> 0
     End Function
 
     Sub New()
