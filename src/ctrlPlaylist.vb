@@ -177,7 +177,7 @@ Public Class ctrlPlaylist
     Public Function JumpToPreviousItem() As Boolean
         ' Wraps from the first item to the last. Unlike JumpToNextItem, this returns False when
         ' there is no active file or it is no longer in the list.
-        If ActiveFile Is Nothing = False Then
+        If ActiveFile IsNot Nothing Then
             Dim ActiveFileI As Integer = files.IndexOf(ActiveFile)
             If ActiveFileI <> -1 Then
                 'Change to previous file
