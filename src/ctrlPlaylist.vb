@@ -362,16 +362,14 @@ Public Class ctrlPlaylist
                 ' items in the order of fileList.
                 If StrComp(FileExtension, ".m3u", CompareMethod.Text) = 0 Then 'playlist
                     'first import list, then playlist
-                    Dim templist As List(Of MusicFileItem) = ParseFileList(holdoverlist.ToArray)
-                    files.AddRange(templist)
+                    files.AddRange(ParseFileList(holdoverlist.ToArray))
                     holdoverlist.Clear()
 
                     LoadM3UList(wf)
 
                 ElseIf StrComp(FileExtension, ".pls", CompareMethod.Text) = 0 Then 'playlist
                     'first import list, then playlist
-                    Dim templist As List(Of MusicFileItem) = ParseFileList(holdoverlist.ToArray)
-                    files.AddRange(templist)
+                    files.AddRange(ParseFileList(holdoverlist.ToArray))
                     holdoverlist.Clear()
 
                     LoadPLSList(wf)
@@ -385,8 +383,7 @@ Public Class ctrlPlaylist
                 holdoverlist.AddRange(Util_ScanForAudioFiles(wf))
             End If
         Next
-        Dim templist2 As List(Of MusicFileItem) = ParseFileList(holdoverlist.ToArray)
-        files.AddRange(templist2)
+        files.AddRange(ParseFileList(holdoverlist.ToArray))
 
         If InsertPos = -1 Then
             ' With no insert position the view scrolls to the first appended item.
