@@ -252,9 +252,9 @@ Partial Friend Class VUMeter_UserCtrl
         PropBag.WriteProperty("Value", m_Value, m_def_Value)
         PropBag.WriteProperty("Color1", m_Color1, m_def_Color1)
         PropBag.WriteProperty("Color2", m_Color2, m_def_Color2)
-        PropBag.WriteProperty("BorderVisible", m_BorderVisible, True)
+        PropBag.WriteProperty("BorderVisible", m_BorderVisible, m_def_BorderVisible)
         PropBag.WriteProperty("BorderColor", m_BorderColor, m_def_BorderColor)
-        PropBag.WriteProperty("ShowEmptyBars", m_ShowEmptyBars, False)
+        PropBag.WriteProperty("ShowEmptyBars", m_ShowEmptyBars, m_def_ShowEmptyBars)
         PropBag.WriteProperty("EmptyBarColor", m_EmptyBarColor, m_def_EmptyBarColor)
     End Sub
 
