@@ -363,11 +363,11 @@ Public Class waveformViewer
     End Property
 
     Private Sub DrawWaveForm(ByVal e As System.Windows.Forms.PaintEventArgs)
-        Dim saveWidth As Integer = Me.ClientRectangle.Height - SnapshotStartY '117 - 16 = 101
+        Dim bandHeight As Integer = Me.ClientRectangle.Height - SnapshotStartY '117 - 16 = 101
         If gradient1 IsNot Nothing AndAlso gradient2 IsNot Nothing Then
             With e.Graphics
-                .FillRectangle(gradient1, 0, SnapshotStartY, Me.ClientRectangle.Width, CInt(saveWidth / 2))
-                .FillRectangle(gradient2, 0, CInt(SnapshotStartY + saveWidth / 2), Me.ClientRectangle.Width, CInt(saveWidth / 2))
+                .FillRectangle(gradient1, 0, SnapshotStartY, Me.ClientRectangle.Width, CInt(bandHeight / 2))
+                .FillRectangle(gradient2, 0, CInt(SnapshotStartY + bandHeight / 2), Me.ClientRectangle.Width, CInt(bandHeight / 2))
             End With
         End If
 
@@ -384,13 +384,13 @@ Public Class waveformViewer
             Dim Y As Integer  'Scaled Y up/down from center to snapshot height, always > 0
             ' The envelope height is realY's share of 65535, applied to the band. It is at least
             ' 1, so silence still shows a line. 32767 in a 101 px band gives about 50.
-            Y = saveWidth * (realY / 65535)
+            Y = bandHeight * (realY / 65535)
             If Y < 1 Then Y = 1
 
             Dim YTop As Integer
-            YTop = SnapshotStartY + (saveWidth - Y) / 2
+            YTop = SnapshotStartY + (bandHeight - Y) / 2
             Dim YBottom As Integer
-            YBottom = (saveWidth - Y) / 2
+            YBottom = (bandHeight - Y) / 2
 
             ' The waveform is drawn by masking. The background colour covers from the top down to
             ' YTop and from the bottom up by YBottom, so the gradient shows only inside the
