@@ -353,12 +353,10 @@ Public Class waveformViewer
     ''' </summary>
     Private Property MarkX(ByVal Index As Integer) As Integer
         Get
-            Dim PixelsPerSecD As Double = PixelsPerSec
-            Return Me(Index) * PixelsPerSecD
+            Return Me(Index) * PixelsPerSec
         End Get
         Set(ByVal Value As Integer)
-            Dim PixelsPerSecD As Double = PixelsPerSec
-            Me(Index) = Value / PixelsPerSecD
+            Me(Index) = Value / PixelsPerSec
         End Set
     End Property
 
