@@ -517,7 +517,7 @@ Partial Friend Class pbMicX
 			' Save the propery value to the local private variable.
 			m_MicVolume = Value
 			' Display the updated mic volume status in code.
-			SetMicControlValue(CInt(m_MicVolume), m_mxc_volume)
+			SetMicControlValue(m_MicVolume, m_mxc_volume)
 			RaiseEvent MicVolumeChange()
 		End Set
 	End Property
