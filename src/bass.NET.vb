@@ -1,36 +1,5 @@
 Imports System.Runtime.InteropServices
 
-Partial Public Class frmPlayer
-    Inherits System.Windows.Forms.Form
-
-    ''' <summary>
-    ''' Playback stops before the save prompt. If SaveProject_Continue returns False, the
-    ''' current project and playlist selection stay as they are.
-    ''' </summary>
-    Private Sub CtrlPlaylist1_ItemDoubleClicked(ByVal Item As ctrlPlaylist.MusicFileItem) Handles CtrlPlaylist1.ItemDoubleClicked
-
-        StopPlaybackOrRecording()
-        If SaveProject_Continue() Then
-            ' The player is freed before the project reference is dropped, so the old stream
-            ' is released and not left to the garbage collector.
-            Project.Player.Free()
-            Project = Nothing
-            Me.LoadCreateDefaultProject(Item.FilePath)
-            ' A song that can't be loaded leaves an empty project, as New project does.
-            If Project Is Nothing Then CreateNewProject()
-            ' The newly loaded project starts unchanged, so the next song switch does not
-            ' prompt to save it.
-            Project.FileChanged = False
-
-            Me.BtnPlay_Click(Nothing)
-            ' The active item changes only after play is started.
-            CtrlPlaylist1.ActiveFile = Item
-
-        End If
-    End Sub
-
-End Class
-
 Public Class FXBaseClass
     Private FXHandle As Integer
     Private lStreamHandle As Integer
