@@ -57,7 +57,7 @@ Partial Public Class frmPlayer
         If mlModel_stems Is Nothing Then lblmlError.Visible = True
         tmrMoveForm.Enabled = True
     End Sub
-    Private Sub ParseBannerFile()
+    Private Sub DownloadBannerFile()
         Try
             ApplicationClass.BannerFile = IO.Path.GetTempFileName
             Dim wc As New WebClient
@@ -69,7 +69,7 @@ Partial Public Class frmPlayer
     End Sub
     Private Sub TimerWelcome_Tick(sender As Object, e As EventArgs) Handles TimerWelcome.Tick
         TimerWelcome.Enabled = False
-        ParseBannerFile()
+        DownloadBannerFile()
     End Sub
     Private Sub BannerDownloaded(sender As Object, e As AsyncCompletedEventArgs)
         Try
