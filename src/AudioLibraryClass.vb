@@ -173,10 +173,11 @@ Public Class AudioLibraryClass
                 RaiseEvent EndFilesScan()
             End If
             ' Files offered through AddFileToList during the scan are added here, once the list is
-            ' no longer being enumerated.
+            ' no longer being enumerated. A file offered twice, or found by the scan too, is added
+            ' once.
             If EndOfScanList.Count > 0 Then
                 For Each filei As AudioLibraryFileHolder In EndOfScanList
-                    AudioFilesList.Add(filei, filei.FilePath)
+                    If Not AudioFilesList.Contains(filei.FilePath) Then AudioFilesList.Add(filei, filei.FilePath)
                 Next
                 EndOfScanList.Clear()
             End If

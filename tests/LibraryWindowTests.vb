@@ -45,6 +45,24 @@ Public Class LibraryWindowTests
     End Sub
 
     <Fact>
+    Public Sub SongsLoadedDuringAScanJoinTheLibraryOnce()
+        ' The player offers each song it loads; during a scan the offer waits for the scan's end.
+        ' A song loaded twice, or one the scan finds itself, is added once.
+        Dim Folder As String = NewTempDir()
+        MakeWav(Path.Combine(Folder, "a.wav"), 1, 440)
+        Dim Library As New AudioLibraryClass
+        Library.SetScanDirs("|" & Folder)
+        AddHandler Library.StartNewFilesScan,
+            Sub(Count As Integer)
+                For Each Song As String In {"/elsewhere/song.wav", "/elsewhere/song.wav", Path.Combine(Folder, "a.wav")}
+                    Library.AddFileToList(New AudioLibraryFileHolder(Song, "X", "Song"))
+                Next
+            End Sub
+        Library.ScanNewFiles(Nothing)
+        Assert.Equal(2, Library.AudioFilesList.Count)
+    End Sub
+
+    <Fact>
     Public Sub FilterShowsTheItemsHavingEveryWord()
         EnsureStarted()
         Dim Beatles As New AudioLibraryFileHolder("/filter/1.mp3", "The Beatles", "Come Together") With {.Year = "1969"}
