@@ -188,14 +188,15 @@ Partial Public Class frmPlayer
         End If
 
         ' The player must be initialised and positioned, with the EQ applied, before Play; its
-        ' argument is True only when stem separation is off.
+        ' argument is True only when stem separation is off. The sliders reach the new EQ bands
+        ' only while IsPlaying is True, so it is set before ApplyCurEQ.
         Project.Player.InitPlayback()
         Project.Player.Seek(HScrollBar1.Value)
+        IsPlaying = True
         ApplyCurEQ()
         Project.Player.Play(Not (chkEnableStemSeparation.Checked))
 
         flatBtnPLAY.Image = My.Resources.iconPause_trans
-        IsPlaying = True
 
         TimerPlayback.Enabled = True
         TimerRMSLevel.Enabled = True

@@ -210,7 +210,7 @@ Partial Public Class frmPlayer
     End Sub
 
     Private Sub TrackBar1_Scroll(sender As Object, e As EventArgs) Handles TrkGain.Scroll, trkEQ1.Scroll, trkEQ2.Scroll, trkEQ3.Scroll, trkEQ4.Scroll, trkEQ5.Scroll
-        ' The EQ bands exist only from playback on; Play applies the sliders with ApplyCurEQ.
+        ' The EQ bands exist only from playback on; Play sets IsPlaying, then applies the sliders with ApplyCurEQ.
         If Project Is Nothing OrElse Project.MusicFile = "" OrElse Not (IsPlaying Or IsRecording) Then Exit Sub
         With DirectCast(sender, TrackBar)
             If sender Is TrkGain Then

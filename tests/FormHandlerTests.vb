@@ -179,8 +179,14 @@ Public Class FormHandlerTests
         With Player
             .ComboMusicEQ.SelectedItem = "Handler rock"
             Assert.Equal({6, 3, -2, 4, 7, -3}, { .trkEQ1.Value, .trkEQ2.Value, .trkEQ3.Value, .trkEQ4.Value, .trkEQ5.Value, .TrkGain.Value})
+            ' Play builds the bands and puts the sliders on them, where they are heard.
+            Invoke(Player, "BtnPlay_Click", Player)
+            Assert.Equal({6.0F, 7.0F, -3.0F}, {Project.MusicFX.EQ(0), Project.MusicFX.EQ(4), CSng(Project.Player.MusicGain_dB)})
+            Wait(700)
+            Assert.InRange(.VuMeterMusic.Value, 6500, 7500)
             .trkEQ1.Value = OldGains(0) : .trkEQ2.Value = OldGains(1) : .trkEQ3.Value = OldGains(2)
             .trkEQ4.Value = OldGains(3) : .trkEQ5.Value = OldGains(4) : .TrkGain.Value = OldGains(5)
+            Invoke(Player, "StopPlaybackOrRecording")
         End With
         My.Settings.JamAppMusicEQPath = OldPath
     End Sub
